@@ -1,0 +1,20 @@
+''' <summary>
+''' Classe che contiene una funzione g(x) ottenuta come moltiplicazione delle funzioni f e l.
+''' </summary>
+Public NotInheritable Class MatFunOpMoltiplica
+    Inherits MatFunOpBinario
+
+    ''' <summary>
+    ''' Costruttore della classe.
+    ''' </summary>
+    ''' <param name="g">Funzione g del tipo g(x)=[funzione composta di (f(x))].</param>
+    ''' <param name="f">Funzione f del tipo g(x)=[funzione composta di (f(x))].</param>
+    Public Sub New(ByVal g As MatFunzione, ByVal f As MatFunzione)
+        ' The arguments are swapped; the product f(x)*g(x) does not depend on the order.
+        MyBase.New(f, g)
+    End Sub
+
+    Public Overrides Function Valore(ByVal x As Double) As Double
+        Return m_g.Valore(x) * m_f.Valore(x)
+    End Function
+End Class
