@@ -46,7 +46,7 @@ Public MustInherit Class MatFunzione
     End Operator
 
     Public Shared Operator -(ByVal a As MatFunzione, ByVal b As MatFunzione) As MatFunOpSottrai
-        Return New MatFunOpSottrai(a, b)
+        Return New MatFunOpSottrai(b, a)
     End Operator
 
     Public Shared Operator *(ByVal a As MatFunzione, ByVal b As MatFunzione) As MatFunOpMoltiplica
@@ -54,7 +54,7 @@ Public MustInherit Class MatFunzione
     End Operator
 
     Public Shared Operator /(ByVal a As MatFunzione, ByVal b As MatFunzione) As MatFunOpDividi
-        Return New MatFunOpDividi(a, b)
+        Return New MatFunOpDividi(b, a)
     End Operator
 
 End Class
