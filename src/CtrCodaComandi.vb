@@ -155,10 +155,10 @@ Public Class CtrCodaComandi
  ''' <summary>Messaggio per l'utente.</summary>
  ''' <param name="e">Parametri degli eventi connessi al messaggio.</param>
  Private Sub m_cc_IsCmdMessaggio(ByVal sender As Object, ByVal e As Msg.MessaggioEventArgs) Handles m_cc.IsCmdMessaggio
-  ' Only Informa messages go to the log without interrupting the user; every other type opens a
+  ' Only Informazione messages go to the log without interrupting the user; every other type opens a
   ' message box.
   Select Case e.Tipo
-   Case Msg.TipoMessaggio.Informa : c_lm.Items.Add(String.Format("{0} - {1}", e.Titolo, e.Testo))
+   Case Msg.TipoMessaggio.Informazione : c_lm.Items.Add(String.Format("{0} - {1}", e.Titolo, e.Testo))
    Case Else
     Dim msgbx As IMsgAscoltatore = New AppMsgMessageBox
     msgbx.Messaggio(e.Testo, e.Titolo, e.Tipo)

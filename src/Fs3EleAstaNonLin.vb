@@ -404,7 +404,7 @@ Public Class Fs3EleAstaNonLin
       If m_len.Numero <= 1 OrElse
          m_len.PuntoX(m_len.Numero - 1) - m_len.PuntoX(0) <= 0R Then
         aee.Errore(String.Format("Elemento Id ""{0}"", Nome ""{1}"", Tipo ""AstaNonLineare"": deformazione assiale - sforzo normale, curva non definita o con dominio nullo.", Me.Id, Me.Nome),
-                   MdlUtils32.Err.LivelloErrore.Errore)
+                   Err.LivelloErrore.Errore)
       End If
     End If
 

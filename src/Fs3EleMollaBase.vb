@@ -259,14 +259,14 @@ Public Class Fs3EleMollaBase
         Call MyBase.Controlla(aee)
 
         ' Controlla le rigidezze
-        If Me.m_ktx = 0 AndAlso Me.m_kty = 0 AndAlso Me.m_krz = 0 Then aee.Errore(String.Format("Elemento Id ""{0}"", Nome ""{1}"", Tipo ""Molla"": rigidezze tutte nulle.", Me.Id, Me.Nome), Err.LivelloErrore.ERR)
+        If Me.m_ktx = 0 AndAlso Me.m_kty = 0 AndAlso Me.m_krz = 0 Then aee.Errore(String.Format("Elemento Id ""{0}"", Nome ""{1}"", Tipo ""Molla"": rigidezze tutte nulle.", Me.Id, Me.Nome), Err.LivelloErrore.Errore)
         ' NaN, infinite and negative values are each reported as an error.
-        If Double.IsNaN(Me.m_ktx) OrElse Double.IsInfinity(Me.m_ktx) OrElse Me.m_ktx < 0 Then aee.Errore(String.Format("Elemento Id ""{0}"", Nome ""{1}"", Tipo ""Molla"": rigidezza traslazione X negativa.", Me.Id, Me.Nome), Err.LivelloErrore.ERR)
-        If Double.IsNaN(Me.m_kty) OrElse Double.IsInfinity(Me.m_kty) OrElse Me.m_kty < 0 Then aee.Errore(String.Format("Elemento Id ""{0}"", Nome ""{1}"", Tipo ""Molla"": rigidezza traslazione Y negativa.", Me.Id, Me.Nome), Err.LivelloErrore.ERR)
-        If Double.IsNaN(Me.m_ktz) OrElse Double.IsInfinity(Me.m_ktz) OrElse Me.m_ktz < 0 Then aee.Errore(String.Format("Elemento Id ""{0}"", Nome ""{1}"", Tipo ""Molla"": rigidezza traslazione Z negativa.", Me.Id, Me.Nome), Err.LivelloErrore.ERR)
-        If Double.IsNaN(Me.m_krx) OrElse Double.IsInfinity(Me.m_krx) OrElse Me.m_krx < 0 Then aee.Errore(String.Format("Elemento Id ""{0}"", Nome ""{1}"", Tipo ""Molla"": rigidezza rotazione X negativa.", Me.Id, Me.Nome), Err.LivelloErrore.ERR)
-        If Double.IsNaN(Me.m_kry) OrElse Double.IsInfinity(Me.m_kry) OrElse Me.m_kry < 0 Then aee.Errore(String.Format("Elemento Id ""{0}"", Nome ""{1}"", Tipo ""Molla"": rigidezza rotazione Y negativa.", Me.Id, Me.Nome), Err.LivelloErrore.ERR)
-        If Double.IsNaN(Me.m_krz) OrElse Double.IsInfinity(Me.m_krz) OrElse Me.m_krz < 0 Then aee.Errore(String.Format("Elemento Id ""{0}"", Nome ""{1}"", Tipo ""Molla"": rigidezza rotazione Z negativa.", Me.Id, Me.Nome), Err.LivelloErrore.ERR)
+        If Double.IsNaN(Me.m_ktx) OrElse Double.IsInfinity(Me.m_ktx) OrElse Me.m_ktx < 0 Then aee.Errore(String.Format("Elemento Id ""{0}"", Nome ""{1}"", Tipo ""Molla"": rigidezza traslazione X negativa.", Me.Id, Me.Nome), Err.LivelloErrore.Errore)
+        If Double.IsNaN(Me.m_kty) OrElse Double.IsInfinity(Me.m_kty) OrElse Me.m_kty < 0 Then aee.Errore(String.Format("Elemento Id ""{0}"", Nome ""{1}"", Tipo ""Molla"": rigidezza traslazione Y negativa.", Me.Id, Me.Nome), Err.LivelloErrore.Errore)
+        If Double.IsNaN(Me.m_ktz) OrElse Double.IsInfinity(Me.m_ktz) OrElse Me.m_ktz < 0 Then aee.Errore(String.Format("Elemento Id ""{0}"", Nome ""{1}"", Tipo ""Molla"": rigidezza traslazione Z negativa.", Me.Id, Me.Nome), Err.LivelloErrore.Errore)
+        If Double.IsNaN(Me.m_krx) OrElse Double.IsInfinity(Me.m_krx) OrElse Me.m_krx < 0 Then aee.Errore(String.Format("Elemento Id ""{0}"", Nome ""{1}"", Tipo ""Molla"": rigidezza rotazione X negativa.", Me.Id, Me.Nome), Err.LivelloErrore.Errore)
+        If Double.IsNaN(Me.m_kry) OrElse Double.IsInfinity(Me.m_kry) OrElse Me.m_kry < 0 Then aee.Errore(String.Format("Elemento Id ""{0}"", Nome ""{1}"", Tipo ""Molla"": rigidezza rotazione Y negativa.", Me.Id, Me.Nome), Err.LivelloErrore.Errore)
+        If Double.IsNaN(Me.m_krz) OrElse Double.IsInfinity(Me.m_krz) OrElse Me.m_krz < 0 Then aee.Errore(String.Format("Elemento Id ""{0}"", Nome ""{1}"", Tipo ""Molla"": rigidezza rotazione Z negativa.", Me.Id, Me.Nome), Err.LivelloErrore.Errore)
 
         ' Termina
         Return aee.NumeroErrori - ierr_0

@@ -175,7 +175,7 @@ Public MustInherit Class Fs3Elemento
   ''' Controlla i dati inseriti nell'elemento.
   ''' </summary>
   ''' <returns>Numero di errori riscontrati.</returns>
-  Public Function Controlla() As Integer
+  Public Function Controlla() As Integer Implements IErrAutoDiagnosi.Controlla
     Dim aes As New ErrAscoltaEccezione(Nothing, False)
     Return Me.Controlla(aes)
   End Function

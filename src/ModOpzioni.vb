@@ -136,7 +136,7 @@ Public MustInherit Class ModOpzioni
     End Sub
 
     Protected MustOverride Sub EseguiControllo(ByVal aee As IErrAscoltatoreEsteso)
-    Public Function Controlla() As Integer
+    Public Function Controlla() As Integer Implements IErrAutoDiagnosi.Controlla
         Dim aee As New ErrAscoltaEccezione(Nothing, False)
         EseguiControllo(aee)
         Return aee.NumeroErrori
@@ -145,7 +145,7 @@ Public MustInherit Class ModOpzioni
     ''' Returns only the errors added by this check. For example, 3 errors before and 5 after
     ''' gives 2.
     ''' </summary>
-    Public Function Controlla(ByVal aee As IErrAscoltatoreEsteso) As Integer
+    Public Function Controlla(ByVal aee As IErrAscoltatoreEsteso) As Integer Implements IErrAutoDiagnosi.Controlla
         Dim aee1 As New ErrAscoltaEccezione(aee, True)
         Dim ie As Integer = aee1.NumeroErrori
         EseguiControllo(aee1)
