@@ -1,5 +1,5 @@
 ''' <summary>
-''' Ascoltatore che conta gli errori ricevuti e li inoltra all'ascoltatore fornito, se presente.
+''' Ascoltatore che conta gli errori ricevuti (il livello Avviso non conta) e li inoltra all'ascoltatore fornito, se presente.
 ''' Se non c'è un ascoltatore a cui inoltrarli e lancia è Vero, ogni errore solleva un'eccezione
 ''' con il testo dell'errore.
 ''' </summary>
@@ -30,8 +30,10 @@ Public Class ErrAscoltaEccezione
 
     ''' <summary>
     ''' Conta l'errore e, se non c'è a chi inoltrarlo e lancia è Vero, solleva l'eccezione.
+    ''' Il livello Avviso non conta come errore.
     ''' </summary>
-    Private Sub Conta(ByVal testo As String)
+    Private Sub Conta(ByVal testo As String, ByVal liv As Err.LivelloErrore)
+        If liv = Err.LivelloErrore.Avviso Then Exit Sub
         m_nerr += 1
         If m_aee Is Nothing AndAlso m_lancia Then Throw New ApplicationException(testo)
     End Sub
@@ -52,12 +54,12 @@ Public Class ErrAscoltaEccezione
 
     Public Sub Errore(ByVal testo As String, ByVal liv As Err.LivelloErrore) Implements IErrAscoltatore.Errore
         If m_aee IsNot Nothing Then m_aee.Errore(testo, liv)
-        Conta(testo)
+        Conta(testo, liv)
     End Sub
 
     Public Sub Errore(ByVal testo As String, ByVal titolo As String, ByVal liv As Err.LivelloErrore) Implements IErrAscoltatore.Errore
         If m_aee IsNot Nothing Then m_aee.Errore(testo, titolo, liv)
-        Conta(testo)
+        Conta(testo, liv)
     End Sub
 
 #End Region
@@ -66,92 +68,92 @@ Public Class ErrAscoltaEccezione
 
     Public Sub ErroreIndiceInadatto(ByVal i As Integer, ByVal liv As Err.LivelloErrore) Implements IErrAscoltatoreEsteso.ErroreIndiceInadatto
         If m_aee IsNot Nothing Then m_aee.ErroreIndiceInadatto(i, liv)
-        Conta(Err.StringaErrIndiceInadatto(i))
+        Conta(Err.StringaErrIndiceInadatto(i), liv)
     End Sub
 
     Public Sub ErroreIndiceInadatto(ByVal i As Integer, ByVal titolo As String, ByVal liv As Err.LivelloErrore) Implements IErrAscoltatoreEsteso.ErroreIndiceInadatto
         If m_aee IsNot Nothing Then m_aee.ErroreIndiceInadatto(i, titolo, liv)
-        Conta(Err.StringaErrIndiceInadatto(i))
+        Conta(Err.StringaErrIndiceInadatto(i), liv)
     End Sub
 
     Public Sub ErroreNumeroInadatto(ByVal v As Double, ByVal g As UMisGrandezza, ByVal liv As Err.LivelloErrore) Implements IErrAscoltatoreEsteso.ErroreNumeroInadatto
         If m_aee IsNot Nothing Then m_aee.ErroreNumeroInadatto(v, g, liv)
-        Conta(Err.StringaErrNumeroInadatto(v, g))
+        Conta(Err.StringaErrNumeroInadatto(v, g), liv)
     End Sub
 
     Public Sub ErroreNumeroInadatto(ByVal v As Double, ByVal g As UMisGrandezza, ByVal titolo As String, ByVal liv As Err.LivelloErrore) Implements IErrAscoltatoreEsteso.ErroreNumeroInadatto
         If m_aee IsNot Nothing Then m_aee.ErroreNumeroInadatto(v, g, titolo, liv)
-        Conta(Err.StringaErrNumeroInadatto(v, g))
+        Conta(Err.StringaErrNumeroInadatto(v, g), liv)
     End Sub
 
     Public Sub ErroreNumeroOltreLimiteInf(ByVal v As Double, ByVal vmin As Double, ByVal g As UMisGrandezza, ByVal liv As Err.LivelloErrore) Implements IErrAscoltatoreEsteso.ErroreNumeroOltreLimiteInf
         If m_aee IsNot Nothing Then m_aee.ErroreNumeroOltreLimiteInf(v, vmin, g, liv)
-        Conta(Err.StringaErrNumeroOltreLimiteInf(v, vmin, g))
+        Conta(Err.StringaErrNumeroOltreLimiteInf(v, vmin, g), liv)
     End Sub
 
     Public Sub ErroreNumeroOltreLimiteInf(ByVal v As Double, ByVal vmin As Double, ByVal g As UMisGrandezza, ByVal titolo As String, ByVal liv As Err.LivelloErrore) Implements IErrAscoltatoreEsteso.ErroreNumeroOltreLimiteInf
         If m_aee IsNot Nothing Then m_aee.ErroreNumeroOltreLimiteInf(v, vmin, g, titolo, liv)
-        Conta(Err.StringaErrNumeroOltreLimiteInf(v, vmin, g))
+        Conta(Err.StringaErrNumeroOltreLimiteInf(v, vmin, g), liv)
     End Sub
 
     Public Sub ErroreNumeroOltreLimiteInf(ByVal msg As String, ByVal v As Double, ByVal vmin As Double, ByVal g As UMisGrandezza, ByVal liv As Err.LivelloErrore) Implements IErrAscoltatoreEsteso.ErroreNumeroOltreLimiteInf
         If m_aee IsNot Nothing Then m_aee.ErroreNumeroOltreLimiteInf(msg, v, vmin, g, liv)
-        Conta(Err.StringaErrNumeroOltreLimiteInf(v, vmin, g, msg))
+        Conta(Err.StringaErrNumeroOltreLimiteInf(v, vmin, g, msg), liv)
     End Sub
 
     Public Sub ErroreNumeroOltreLimiteInf(ByVal msg As String, ByVal v As Double, ByVal vmin As Double, ByVal g As UMisGrandezza, ByVal titolo As String, ByVal liv As Err.LivelloErrore) Implements IErrAscoltatoreEsteso.ErroreNumeroOltreLimiteInf
         If m_aee IsNot Nothing Then m_aee.ErroreNumeroOltreLimiteInf(msg, v, vmin, g, titolo, liv)
-        Conta(Err.StringaErrNumeroOltreLimiteInf(v, vmin, g, msg))
+        Conta(Err.StringaErrNumeroOltreLimiteInf(v, vmin, g, msg), liv)
     End Sub
 
     Public Sub ErroreNumeroOltreLimiteSup(ByVal v As Double, ByVal vmax As Double, ByVal g As UMisGrandezza, ByVal liv As Err.LivelloErrore) Implements IErrAscoltatoreEsteso.ErroreNumeroOltreLimiteSup
         If m_aee IsNot Nothing Then m_aee.ErroreNumeroOltreLimiteSup(v, vmax, g, liv)
-        Conta(Err.StringaErrNumeroOltreLimiteSup(v, vmax, g))
+        Conta(Err.StringaErrNumeroOltreLimiteSup(v, vmax, g), liv)
     End Sub
 
     Public Sub ErroreNumeroOltreLimiteSup(ByVal v As Double, ByVal vmax As Double, ByVal g As UMisGrandezza, ByVal titolo As String, ByVal liv As Err.LivelloErrore) Implements IErrAscoltatoreEsteso.ErroreNumeroOltreLimiteSup
         If m_aee IsNot Nothing Then m_aee.ErroreNumeroOltreLimiteSup(v, vmax, g, titolo, liv)
-        Conta(Err.StringaErrNumeroOltreLimiteSup(v, vmax, g))
+        Conta(Err.StringaErrNumeroOltreLimiteSup(v, vmax, g), liv)
     End Sub
 
     Public Sub ErroreNumeroOltreLimiteSup(ByVal msg As String, ByVal v As Double, ByVal vmax As Double, ByVal g As UMisGrandezza, ByVal liv As Err.LivelloErrore) Implements IErrAscoltatoreEsteso.ErroreNumeroOltreLimiteSup
         If m_aee IsNot Nothing Then m_aee.ErroreNumeroOltreLimiteSup(msg, v, vmax, g, liv)
-        Conta(Err.StringaErrNumeroOltreLimiteSup(v, vmax, g, msg))
+        Conta(Err.StringaErrNumeroOltreLimiteSup(v, vmax, g, msg), liv)
     End Sub
 
     Public Sub ErroreNumeroOltreLimiteSup(ByVal msg As String, ByVal v As Double, ByVal vmax As Double, ByVal g As UMisGrandezza, ByVal titolo As String, ByVal liv As Err.LivelloErrore) Implements IErrAscoltatoreEsteso.ErroreNumeroOltreLimiteSup
         If m_aee IsNot Nothing Then m_aee.ErroreNumeroOltreLimiteSup(msg, v, vmax, g, titolo, liv)
-        Conta(Err.StringaErrNumeroOltreLimiteSup(v, vmax, g, msg))
+        Conta(Err.StringaErrNumeroOltreLimiteSup(v, vmax, g, msg), liv)
     End Sub
 
     Public Sub ErroreNumeroOltreLimiti(ByVal v As Double, ByVal vmin As Double, ByVal vmax As Double, ByVal g As UMisGrandezza, ByVal liv As Err.LivelloErrore) Implements IErrAscoltatoreEsteso.ErroreNumeroOltreLimiti
         If m_aee IsNot Nothing Then m_aee.ErroreNumeroOltreLimiti(v, vmin, vmax, g, liv)
-        Conta(Err.StringaErrNumeroOltreLimiti(v, vmin, vmax, g))
+        Conta(Err.StringaErrNumeroOltreLimiti(v, vmin, vmax, g), liv)
     End Sub
 
     Public Sub ErroreNumeroOltreLimiti(ByVal v As Double, ByVal vmin As Double, ByVal vmax As Double, ByVal g As UMisGrandezza, ByVal titolo As String, ByVal liv As Err.LivelloErrore) Implements IErrAscoltatoreEsteso.ErroreNumeroOltreLimiti
         If m_aee IsNot Nothing Then m_aee.ErroreNumeroOltreLimiti(v, vmin, vmax, g, titolo, liv)
-        Conta(Err.StringaErrNumeroOltreLimiti(v, vmin, vmax, g))
+        Conta(Err.StringaErrNumeroOltreLimiti(v, vmin, vmax, g), liv)
     End Sub
 
     Public Sub ErroreNumeroOltreLimiti(ByVal msg As String, ByVal v As Double, ByVal vmin As Double, ByVal vmax As Double, ByVal g As UMisGrandezza, ByVal liv As Err.LivelloErrore) Implements IErrAscoltatoreEsteso.ErroreNumeroOltreLimiti
         If m_aee IsNot Nothing Then m_aee.ErroreNumeroOltreLimiti(msg, v, vmin, vmax, g, liv)
-        Conta(Err.StringaErrNumeroOltreLimiti(v, vmin, vmax, g, msg))
+        Conta(Err.StringaErrNumeroOltreLimiti(v, vmin, vmax, g, msg), liv)
     End Sub
 
     Public Sub ErroreNumeroOltreLimiti(ByVal msg As String, ByVal v As Double, ByVal vmin As Double, ByVal vmax As Double, ByVal g As UMisGrandezza, ByVal titolo As String, ByVal liv As Err.LivelloErrore) Implements IErrAscoltatoreEsteso.ErroreNumeroOltreLimiti
         If m_aee IsNot Nothing Then m_aee.ErroreNumeroOltreLimiti(msg, v, vmin, vmax, g, titolo, liv)
-        Conta(Err.StringaErrNumeroOltreLimiti(v, vmin, vmax, g, msg))
+        Conta(Err.StringaErrNumeroOltreLimiti(v, vmin, vmax, g, msg), liv)
     End Sub
 
     Public Sub ErroreTestoInadatto(ByVal s As String, ByVal liv As Err.LivelloErrore) Implements IErrAscoltatoreEsteso.ErroreTestoInadatto
         If m_aee IsNot Nothing Then m_aee.ErroreTestoInadatto(s, liv)
-        Conta(Err.StringaErrTestoInadatto(s))
+        Conta(Err.StringaErrTestoInadatto(s), liv)
     End Sub
 
     Public Sub ErroreTestoInadatto(ByVal s As String, ByVal titolo As String, ByVal liv As Err.LivelloErrore) Implements IErrAscoltatoreEsteso.ErroreTestoInadatto
         If m_aee IsNot Nothing Then m_aee.ErroreTestoInadatto(s, titolo, liv)
-        Conta(Err.StringaErrTestoInadatto(s))
+        Conta(Err.StringaErrTestoInadatto(s), liv)
     End Sub
 
 #End Region

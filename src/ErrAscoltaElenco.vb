@@ -12,7 +12,7 @@ Public Class ErrAscoltaElenco
 #Region "Elenco"
 
     ''' <summary>
-    ''' Numero di errori conservati.
+    ''' Numero di segnalazioni conservate, di ogni livello.
     ''' </summary>
     Public ReadOnly Property Numero() As Integer
         Get
@@ -37,9 +37,16 @@ Public Class ErrAscoltaElenco
 
 #Region "IErrAscoltatore"
 
+    ''' <summary>
+    ''' Numero di errori conservati, senza quelli di livello Avviso.
+    ''' </summary>
     Public ReadOnly Property NumeroErrori() As Integer Implements IErrAscoltatore.NumeroErrori
         Get
-            Return m_el.Count
+            Dim n As Integer = 0
+            For Each de As Err.DatiErrore In m_el
+                If de.Livello <> Err.LivelloErrore.Avviso Then n += 1
+            Next
+            Return n
         End Get
     End Property
 
