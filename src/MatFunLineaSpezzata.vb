@@ -1547,7 +1547,6 @@ Public NotInheritable Class MatFunLineaSpezzata
     Public Overrides Function Equals(ByVal obj As Object) As Boolean
         ' Points are compared in order using their own Equals. The end options do not take
         ' part, so lines differing only in m_oes or m_oei compare equal.
-        If Not MyBase.Equals(obj) Then Return False
         If obj Is Nothing Then
             Return False
         End If
