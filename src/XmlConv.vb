@@ -65,6 +65,7 @@ Public Module XmlConv
     ''' Legge il numero di elementi dall'attributo numero; -1 indica un array nullo.
     ''' </summary>
     Private Function LeggiNumero(ByVal rdr As Xml.XmlReader, ByVal nome As String) As Integer
+        rdr.MoveToFirstAttribute()
         If Not rdr.MoveToNextAttribute() OrElse rdr.LocalName <> AttNumero Then
             Throw New ErrXmlConvAttributoMancanteException(nome, AttNumero)
         End If
