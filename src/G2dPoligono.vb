@@ -1,0 +1,123 @@
+''' <summary>
+''' Poligono piano chiuso, dato dalla lista ordinata dei vertici (l'ultimo si unisce al primo)
+''' </summary>
+<Serializable()> _
+Public Class G2dPoligono
+
+#Region "Campi"
+    Private m_v As List(Of G2dPunto)
+#End Region
+
+#Region "Costruttori"
+    ''' <summary>
+    ''' Poligono senza vertici
+    ''' </summary>
+    Public Sub New()
+        m_v = New List(Of G2dPunto)
+    End Sub
+    ''' <summary>
+    ''' Poligono di n vertici nell'origine, da assegnare per indice
+    ''' </summary>
+    Public Sub New(ByVal n As Integer)
+        m_v = New List(Of G2dPunto)(n)
+        For i As Integer = 0 To n - 1
+            m_v.Add(G2dPunto.Zero)
+        Next
+    End Sub
+#End Region
+
+#Region "Proprieta'"
+    ''' <summary>
+    ''' Numero dei vertici
+    ''' </summary>
+    Public ReadOnly Property NumVertici As Integer
+        Get
+            Return m_v.Count
+        End Get
+    End Property
+    ''' <summary>
+    ''' Vertice i-esimo; l'indice e' preso modulo NumVertici, cosi' Vertice(NumVertici) e' il primo
+    ''' </summary>
+    Public Property Vertice(ByVal i As Integer) As G2dPunto
+        Get
+            Return m_v(IndiceCircolare(i))
+        End Get
+        Set(ByVal value As G2dPunto)
+            m_v(IndiceCircolare(i)) = value
+        End Set
+    End Property
+    ''' <summary>
+    ''' Vero se i vertici girano in senso antiorario (area con segno positiva)
+    ''' </summary>
+    Public ReadOnly Property Antiorario As Boolean
+        Get
+            Return G2d.OrientamentoPoli(m_v, m_v.Count) > 0
+        End Get
+    End Property
+#End Region
+
+#Region "Metodi"
+    Private Function IndiceCircolare(ByVal i As Integer) As Integer
+        Dim n As Integer = m_v.Count
+        If n = 0 Then Return i
+        i = i Mod n
+        If i < 0 Then i += n
+        Return i
+    End Function
+    ''' <summary>
+    ''' Aggiunge un vertice in coda
+    ''' </summary>
+    Public Sub Aggiungi(ByVal p As G2dPunto)
+        m_v.Add(p)
+    End Sub
+    ''' <summary>
+    ''' Elimina tutti i vertici
+    ''' </summary>
+    Public Sub Svuota()
+        m_v.Clear()
+    End Sub
+    ''' <summary>
+    ''' Copia indipendente del poligono
+    ''' </summary>
+    Public Function Clone() As G2dPoligono
+        Dim c As New G2dPoligono()
+        c.m_v.AddRange(m_v)
+        Return c
+    End Function
+    ''' <summary>
+    ''' Elimina i vertici che distano al piu' prec dal segmento che unisce il precedente al successivo
+    ''' (vertici allineati o ripetuti), finche' ne restano almeno tre
+    ''' </summary>
+    Public Sub EliminaVerticiAllineati(ByVal prec As Double)
+        Dim prec2 As Double = prec * prec
+        Dim i As Integer = 0
+        While m_v.Count > 3 AndAlso i < m_v.Count
+            Dim n As Integer = m_v.Count
+            Dim pp As G2dPunto = m_v((i + n - 1) Mod n)
+            Dim ps As G2dPunto = m_v((i + 1) Mod n)
+            If G2d.DistanzaPuntoSegmento2(m_v(i), pp, ps) <= prec2 Then
+                m_v.RemoveAt(i)
+                If i > 0 Then i -= 1
+            Else
+                i += 1
+            End If
+        End While
+    End Sub
+    ''' <summary>
+    ''' Uguale se ha gli stessi vertici nello stesso ordine
+    ''' </summary>
+    Public Overrides Function Equals(ByVal obj As Object) As Boolean
+        Dim p As G2dPoligono = TryCast(obj, G2dPoligono)
+        If p Is Nothing Then Return False
+        If p.m_v.Count <> m_v.Count Then Return False
+        For i As Integer = 0 To m_v.Count - 1
+            If p.m_v(i) <> m_v(i) Then Return False
+        Next
+        Return True
+    End Function
+    Public Overrides Function GetHashCode() As Integer
+        Return m_v.Count
+    End Function
+#End Region
+
+End Class
