@@ -3,6 +3,7 @@
 ''' </summary>
 <Serializable()> _
 Public Class G2dPoligono
+    Implements IXmlConvertibile
 
 #Region "Campi"
     Private m_v As List(Of G2dPunto)
@@ -118,6 +119,50 @@ Public Class G2dPoligono
     Public Overrides Function GetHashCode() As Integer
         Return m_v.Count
     End Function
+#End Region
+
+#Region "IXmlConvertibile"
+    ''' <summary>
+    '''   Converte in XML: un elemento con un G2dPunto per vertice
+    ''' </summary>
+    Public Sub ConvertiInXml(ByVal wrt As Xml.XmlWriter, ByVal ns_uri As String) Implements IXmlConvertibile.ConvertiInXml
+        wrt.WriteStartElement("G2dPoligono", ns_uri)
+        wrt.WriteAttributeString("versione", ns_uri, "1.0")
+        For Each p As G2dPunto In m_v
+            p.ConvertiInXml(wrt, ns_uri)
+        Next
+        wrt.WriteEndElement()
+    End Sub
+    ''' <summary>
+    '''   Conversione da XML: i vertici letti sostituiscono quelli presenti; il reader resta dopo l'elemento
+    ''' </summary>
+    Public Sub ConvertiDaXml(ByVal rdr As Xml.XmlReader, ByVal ns_uri As String) Implements IXmlConvertibile.ConvertiDaXml
+        If rdr.NodeType <> Xml.XmlNodeType.Element OrElse rdr.LocalName <> "G2dPoligono" Then
+            Throw New ErrXmlConvNomeElementoException("G2dPoligono", rdr.LocalName)
+        End If
+        If Not rdr.MoveToFirstAttribute() OrElse rdr.LocalName <> "versione" Then
+            Throw New ErrXmlConvAttributoMancanteException("G2dPoligono", "versione")
+        End If
+        If rdr.Value <> "1.0" Then Throw New ErrXmlConvVersioneException("G2dPoligono", rdr.Value)
+        rdr.MoveToElement()
+        Dim d As Integer = rdr.Depth
+        m_v.Clear()
+        If rdr.IsEmptyElement Then
+            rdr.Read()
+            Return
+        End If
+        rdr.Read()
+        Do While Not rdr.EOF AndAlso rdr.Depth > d
+            If rdr.NodeType = Xml.XmlNodeType.Element Then
+                Dim p As G2dPunto
+                p.ConvertiDaXml(rdr, ns_uri)
+                m_v.Add(p)
+            Else
+                rdr.Read()
+            End If
+        Loop
+        XmlConv.XmlEsciDaElemento(rdr, d)
+    End Sub
 #End Region
 
 End Class

@@ -3,6 +3,7 @@
 ''' </summary>
 <Serializable()> _
 Public Structure G2dPunto
+    Implements IXmlConvertibile
 
 #Region "Campi"
     ''' <summary>
@@ -57,6 +58,41 @@ Public Structure G2dPunto
     Public Function Traslato(ByVal dx As Double, ByVal dy As Double) As G2dPunto
         Return New G2dPunto(x + dx, y + dy)
     End Function
+#End Region
+
+#Region "IXmlConvertibile"
+    ''' <summary>
+    '''   Converte in XML
+    ''' </summary>
+    Public Sub ConvertiInXml(ByVal wrt As Xml.XmlWriter, ByVal ns_uri As String) Implements IXmlConvertibile.ConvertiInXml
+        wrt.WriteStartElement("G2dPunto", ns_uri)
+        wrt.WriteAttributeString("versione", ns_uri, "1.0")
+        wrt.WriteAttributeString("x", ns_uri, Xml.XmlConvert.ToString(x))
+        wrt.WriteAttributeString("y", ns_uri, Xml.XmlConvert.ToString(y))
+        wrt.WriteEndElement()
+    End Sub
+    ''' <summary>
+    '''   Conversione da XML; il reader resta dopo l'elemento
+    ''' </summary>
+    Public Sub ConvertiDaXml(ByVal rdr As Xml.XmlReader, ByVal ns_uri As String) Implements IXmlConvertibile.ConvertiDaXml
+        If rdr.NodeType <> Xml.XmlNodeType.Element OrElse rdr.LocalName <> "G2dPunto" Then
+            Throw New ErrXmlConvNomeElementoException("G2dPunto", rdr.LocalName)
+        End If
+        If Not rdr.MoveToFirstAttribute() OrElse rdr.LocalName <> "versione" Then
+            Throw New ErrXmlConvAttributoMancanteException("G2dPunto", "versione")
+        End If
+        If rdr.Value <> "1.0" Then Throw New ErrXmlConvVersioneException("G2dPunto", rdr.Value)
+        While rdr.MoveToNextAttribute()
+            Select Case rdr.LocalName
+                Case "x"
+                    x = Xml.XmlConvert.ToDouble(rdr.Value)
+                Case "y"
+                    y = Xml.XmlConvert.ToDouble(rdr.Value)
+            End Select
+        End While
+        rdr.MoveToElement()
+        XmlConv.XmlEsciDaElemento(rdr, rdr.Depth)
+    End Sub
 #End Region
 
 #Region "Operatori e confronto"

@@ -3,6 +3,7 @@
 ''' </summary>
 <Serializable()> _
 Public Structure G2dVettore
+    Implements IXmlConvertibile
 
 #Region "Campi"
     ''' <summary>
@@ -129,6 +130,41 @@ Public Structure G2dVettore
     Public Function ProdVett(ByVal b As G2dVettore) As Double
         Return u * b.v - v * b.u
     End Function
+#End Region
+
+#Region "IXmlConvertibile"
+    ''' <summary>
+    '''   Converte in XML
+    ''' </summary>
+    Public Sub ConvertiInXml(ByVal wrt As Xml.XmlWriter, ByVal ns_uri As String) Implements IXmlConvertibile.ConvertiInXml
+        wrt.WriteStartElement("G2dVettore", ns_uri)
+        wrt.WriteAttributeString("versione", ns_uri, "1.0")
+        wrt.WriteAttributeString("u", ns_uri, Xml.XmlConvert.ToString(u))
+        wrt.WriteAttributeString("v", ns_uri, Xml.XmlConvert.ToString(v))
+        wrt.WriteEndElement()
+    End Sub
+    ''' <summary>
+    '''   Conversione da XML; il reader resta dopo l'elemento
+    ''' </summary>
+    Public Sub ConvertiDaXml(ByVal rdr As Xml.XmlReader, ByVal ns_uri As String) Implements IXmlConvertibile.ConvertiDaXml
+        If rdr.NodeType <> Xml.XmlNodeType.Element OrElse rdr.LocalName <> "G2dVettore" Then
+            Throw New ErrXmlConvNomeElementoException("G2dVettore", rdr.LocalName)
+        End If
+        If Not rdr.MoveToFirstAttribute() OrElse rdr.LocalName <> "versione" Then
+            Throw New ErrXmlConvAttributoMancanteException("G2dVettore", "versione")
+        End If
+        If rdr.Value <> "1.0" Then Throw New ErrXmlConvVersioneException("G2dVettore", rdr.Value)
+        While rdr.MoveToNextAttribute()
+            Select Case rdr.LocalName
+                Case "u"
+                    u = Xml.XmlConvert.ToDouble(rdr.Value)
+                Case "v"
+                    v = Xml.XmlConvert.ToDouble(rdr.Value)
+            End Select
+        End While
+        rdr.MoveToElement()
+        XmlConv.XmlEsciDaElemento(rdr, rdr.Depth)
+    End Sub
 #End Region
 
 #Region "Operatori"

@@ -3,6 +3,7 @@
 ''' </summary>
 <Serializable()> _
 Public Structure G3dPunto
+    Implements IXmlConvertibile
 
 #Region "Campi"
     Public x As Double
@@ -30,6 +31,44 @@ Public Structure G3dPunto
             Return New G3dPunto(0.0, 0.0, 0.0)
         End Get
     End Property
+#End Region
+
+#Region "IXmlConvertibile"
+    ''' <summary>
+    '''   Converte in XML
+    ''' </summary>
+    Public Sub ConvertiInXml(ByVal wrt As Xml.XmlWriter, ByVal ns_uri As String) Implements IXmlConvertibile.ConvertiInXml
+        wrt.WriteStartElement("G3dPunto", ns_uri)
+        wrt.WriteAttributeString("versione", ns_uri, "1.0")
+        wrt.WriteAttributeString("x", ns_uri, Xml.XmlConvert.ToString(x))
+        wrt.WriteAttributeString("y", ns_uri, Xml.XmlConvert.ToString(y))
+        wrt.WriteAttributeString("z", ns_uri, Xml.XmlConvert.ToString(z))
+        wrt.WriteEndElement()
+    End Sub
+    ''' <summary>
+    '''   Conversione da XML; il reader resta dopo l'elemento
+    ''' </summary>
+    Public Sub ConvertiDaXml(ByVal rdr As Xml.XmlReader, ByVal ns_uri As String) Implements IXmlConvertibile.ConvertiDaXml
+        If rdr.NodeType <> Xml.XmlNodeType.Element OrElse rdr.LocalName <> "G3dPunto" Then
+            Throw New ErrXmlConvNomeElementoException("G3dPunto", rdr.LocalName)
+        End If
+        If Not rdr.MoveToFirstAttribute() OrElse rdr.LocalName <> "versione" Then
+            Throw New ErrXmlConvAttributoMancanteException("G3dPunto", "versione")
+        End If
+        If rdr.Value <> "1.0" Then Throw New ErrXmlConvVersioneException("G3dPunto", rdr.Value)
+        While rdr.MoveToNextAttribute()
+            Select Case rdr.LocalName
+                Case "x"
+                    x = Xml.XmlConvert.ToDouble(rdr.Value)
+                Case "y"
+                    y = Xml.XmlConvert.ToDouble(rdr.Value)
+                Case "z"
+                    z = Xml.XmlConvert.ToDouble(rdr.Value)
+            End Select
+        End While
+        rdr.MoveToElement()
+        XmlConv.XmlEsciDaElemento(rdr, rdr.Depth)
+    End Sub
 #End Region
 
 #Region "Operatori e confronto"
