@@ -538,7 +538,7 @@ Public Sub EsportaDxf(ByVal fn As String)
     pl = New Dxf.DXFEntPolyline
     pl.Color = 5
     pl.LayerName = "Poligono"
-    pl.Flag = Dxf.DXFPolylineFlags.IsClosed
+    pl.Flag = MideVan.Dxf.DXFPolylineFlags.IsClosed
     pl.Vertex = vx
     dxf.Entities.AggiungiEntPolyline(pl)
   End If
