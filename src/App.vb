@@ -59,4 +59,35 @@ Public Module App
     '
 #End Region
 
+#Region " file dei modelli e dei cataloghi "
+    '
+    ''' <summary>
+    ''' Prefisso del namespace XML dei file dei modelli e dei cataloghi.
+    ''' </summary>
+    Public ReadOnly Property XmlNsPrefixCalrara() As String
+        Get
+            Return "mdv"
+        End Get
+    End Property
+    '
+    ''' <summary>
+    ''' URI del namespace XML dei file dei modelli e dei cataloghi.
+    ''' </summary>
+    Public ReadOnly Property XmlNsURICalrara() As String
+        Get
+            Return "urn:midevan:calrara"
+        End Get
+    End Property
+    '
+    ''' <summary>
+    ''' Colore chiaro dello sfondo della vista CAD.
+    ''' </summary>
+    Public ReadOnly Property ColoreSfondoCalraraChiaro() As Color
+        Get
+            Return Color.White
+        End Get
+    End Property
+    '
+#End Region
+
 End Module
