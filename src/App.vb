@@ -90,4 +90,25 @@ Public Module App
     '
 #End Region
 
+#Region " relazioni "
+    '
+    ''' <summary>
+    ''' Scrive la relazione in HTML nel file MideVanRelazione.html della cartella temporanea
+    ''' (sovrascritto a ogni chiamata) e, se apri, lo apre con il programma associato dal sistema.
+    ''' </summary>
+    Public Sub RelGeneraHtml(ByVal rel As RelRelazione, ByVal apri As Boolean)
+        Dim fn As String = IO.Path.Combine(IO.Path.GetTempPath(), "MideVanRelazione.html")
+        IO.File.WriteAllText(fn, MideVan.Rel.GeneraHtml(rel), New Text.UTF8Encoding(False))
+        If apri Then Diagnostics.Process.Start(fn)
+    End Sub
+    '
+    ''' <summary>
+    ''' Mostra la relazione in HTML nel controllo dato.
+    ''' </summary>
+    Public Sub RelApriWebCtr(ByVal rel As RelRelazione, ByVal wbc As WebBrowser)
+        wbc.DocumentText = MideVan.Rel.GeneraHtml(rel)
+    End Sub
+    '
+#End Region
+
 End Module
