@@ -277,7 +277,7 @@ Public Module Stat
             kn(j).FrequenzaAssoluta = 0
             kn(j).FrequenzaRelativa = 0.0
             kn(j).LimiteInferioreIncluso = False
-            kn(j).LimiteSuperioreIncluso = False
+            kn(j).LimiteSuperioreIncluso = True
             kn(j).LimiteInferiore = x0
             kn(j).LimiteSuperiore = x1
             If j = 0 Then
