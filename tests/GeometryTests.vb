@@ -140,4 +140,82 @@ Public Class GeometryTests
         File.Delete(fn)
     End Sub
 
+    ''' <summary>J17: caduta libera da 10 m: posizione dopo 1 s e istante di arrivo al suolo come da formula chiusa.</summary>
+    <Fact>
+    Public Sub CadutaLibera()
+        Dim p0 As New G3dPunto(1, 2, 10)
+        Dim g As New G3dVettore(0, 0, -Fis.gn)
+        Dim p As G3dPunto = Fis.MotoUniAccelerato(p0, G3dVettore.Zero, g, 1.0)
+        Assert.Equal(10 - Fis.gn / 2, p.z, 12)
+        Assert.Equal(1.0, p.x, 12)
+
+        Dim t0, t1 As Double
+        Assert.Equal(2, Fis.MotoUniAcceleratoIntersecaPiano(p0, G3dVettore.Zero, g, G3dPunto.Zero, G3dVettore.VersoreKz, t0, t1))
+        Assert.Equal(Math.Sqrt(2 * 10 / Fis.gn), Math.Max(t0, t1), 9)
+    End Sub
+
+    ''' <summary>J17: scorrimento su un piano inclinato 3:4 fino a una retta (con attrito) e fino al bordo di un triangolo (senza).</summary>
+    <Fact>
+    Public Sub ScorrimentoSuPianoInclinato()
+        ' Retta x = 4 raggiunta dopo 5 m lungo la pendenza, accelerazione g (sin - tan(fi) cos)
+        Dim t0, t1 As Double
+        Dim n As Integer = Fis.MotoScorrimentoIntersecaRetta(G2dPunto.Zero, G2dVettore.Zero, New G2dVettore(0, -Fis.gn),
+                                                             G2dPunto.Zero, New G2dPunto(4, -3), New G2dPunto(4, 0), G2dVettore.VersoreJy, 10.0, t0, t1)
+        Dim acc As Double = Fis.gn * (0.6 - Math.Tan(10 * Math.PI / 180) * 0.8)
+        Assert.Equal(2, n)
+        Assert.Equal(Math.Sqrt(2 * 5 / acc), Math.Max(t0, t1), 9)
+
+        ' Triangolo nel piano di normale (0.6, 0, 0.8): dal punto interno il corpo scende di 2.75 m fino all'ipotenusa
+        Dim pu As G3dPunto, vu As G3dVettore, wu, tu As Double
+        Dim r As Integer = Fis.MotoScorrimento(New G3dPunto(0.8, 1, -0.6), G3dVettore.Zero, 0, New G3dVettore(0, 0, -Fis.gn),
+                                               G3dPunto.Zero, New G3dPunto(4, 0, -3), New G3dPunto(0, 4, 0), 0, 0, 0, 0, pu, vu, wu, tu, 0.00000001)
+        Assert.True(r >= 3)
+        Assert.Equal(3.0, pu.x, 9)
+        Assert.Equal(-2.25, pu.z, 9)
+        Assert.Equal(Math.Sqrt(2 * 2.75 / (0.6 * Fis.gn)), tu, 9)
+    End Sub
+
+    ''' <summary>Sottoclasse come quella di un chiamante, per leggere i risultati Protected del lettore XYZ.</summary>
+    Private Class LettoreXyz
+        Inherits XyzAscLettore
+        Public Sub New()
+            MyBase.New(0.001)
+        End Sub
+        Public Function Griglia() As Double()()
+            Return {PtX, PtY}
+        End Function
+        Public Function Quota(ir As Integer, ic As Integer, ByRef z As Double) As Boolean
+            Dim p As G3dPunto
+            Dim ok As Boolean = LeggiPunto(ir, ic, p)
+            z = p.z
+            Return ok
+        End Function
+        Public ReadOnly Property QuotaMin As Double
+            Get
+                Return Zmin
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>J19: punti XYZ ordinati in griglia (ascisse entro la precisione unite, nodo mancante segnalato); una riga di due colonne fa fallire la lettura.</summary>
+    <Fact>
+    Public Sub LeggePuntiXyz()
+        Dim fn As String = Path.GetTempFileName()
+        File.WriteAllText(fn, "X;Y;Z" & vbLf & "10;0;2" & vbLf & "0;0;1" & vbLf & "20;0;5" & vbLf &
+                              "0;20;3" & vbLf & "10.0004;20;4" & vbLf)
+        Dim l As New LettoreXyz()
+        Assert.True(l.ApriFileXyz(fn))
+        Assert.Equal({0.0, 10.0, 20.0}, l.Griglia()(0))
+        Assert.Equal({0.0, 20.0}, l.Griglia()(1))
+        Dim z As Double
+        Assert.True(l.Quota(1, 1, z))
+        Assert.Equal(4.0, z)
+        Assert.False(l.Quota(1, 2, z))
+        Assert.Equal(1.0, l.QuotaMin)
+
+        File.WriteAllText(fn, "0 0" & vbLf & "1 1" & vbLf)
+        Assert.False(New LettoreXyz().ApriFileXyz(fn))
+        File.Delete(fn)
+    End Sub
+
 End Class
