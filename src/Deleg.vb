@@ -9,6 +9,11 @@ Public Module Deleg
     Public Delegate Function FunG2dPunto(ByVal p As G2dPunto) As G2dPunto
 
     ''' <summary>
+    ''' Gestore del movimento del mouse su un CtrMiniCad
+    ''' </summary>
+    Public Delegate Sub SubCadMouseMove(ByVal sender As Object, ByVal e As CtrMiniCad.ISCadMouseEventArgs)
+
+    ''' <summary>
     ''' Procedura senza argomenti
     ''' </summary>
     Public Delegate Sub SubVoid()
