@@ -10,6 +10,19 @@ Public NotInheritable Class SdcAreaFerro
     Implements System.ICloneable
     Implements IXmlConvertibile
 
+    ''' <summary>
+    ''' Area ferro nell'origine con diametro nullo
+    ''' </summary>
+    Public Sub New()
+    End Sub
+
+    ''' <summary>
+    ''' Area ferro nel punto x,y con diametro d
+    ''' </summary>
+    Public Sub New(ByVal x As Double, ByVal y As Double, ByVal d As Double)
+        m_p = New G2dPunto(x, y)
+        m_d = d
+    End Sub
 
     ''' <summary>
     ''' Componente x del punto sulla sezione
