@@ -36,7 +36,7 @@ Public NotInheritable Class Fs3EleAsta
         Dim rz1 As Double
 
         If MyBase.NumeroNodi <> 2 Then Return G3dVettore.Zero
-        If MyBase.Item(0) Is Nothing OrElse MyBase.Item(1) Is Nothing Then Return G3dVettore.Zero
+        If MyBase.Nodo(0) Is Nothing OrElse MyBase.Nodo(1) Is Nothing Then Return G3dVettore.Zero
         MyBase.SpostamentiLocali(u0, v0, w0, rx0, ry0, rz0, u1, v1, w1, rx1, ry1, rz1)
 
         ' lunghezza dell'elemento
@@ -82,7 +82,7 @@ Public NotInheritable Class Fs3EleAsta
         Dim nn As Double
 
         If MyBase.NumeroNodi <> 2 Then Return 0
-        If MyBase.Item(0) Is Nothing OrElse MyBase.Item(1) Is Nothing Then Return 0
+        If MyBase.Nodo(0) Is Nothing OrElse MyBase.Nodo(1) Is Nothing Then Return 0
 
         MyBase.SpostamentiLocali(u0, v0, w0, rx0, ry0, rz0, u1, v1, w1, rx1, ry1, rz1)
 
