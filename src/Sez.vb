@@ -174,8 +174,8 @@ Public Module Sez
         risCls.DefoMassima = Mx_res
         ' The stresses come out negated, which can reverse their order, so they are sorted again
         ' before being stored.
-        N_res = -CsdParaRettSigma(N_res, Ecu, Ec2, Lam, fcd, True)
-        Mx_res = -CsdParaRettSigma(Mx_res, Ecu, Ec2, Lam, fcd, True)
+        N_res = -CsdParaRettSigma(-N_res, Ecu, Ec2, Lam, fcd, True)
+        Mx_res = -CsdParaRettSigma(-Mx_res, Ecu, Ec2, Lam, fcd, True)
         If N_res > Mx_res Then Scambia(N_res, Mx_res)
         risCls.TensioneMinima = N_res
         risCls.TensioneMassima = Mx_res
