@@ -288,10 +288,9 @@ Public Class Fs3EleAstaNonLin
   ''' </summary>
   ''' <param name="v">Vettore da riempire.</param>
   Protected Friend Overrides Sub CalcolaForzeNodali(v As MatVettore)
-    ' Entries 3 to 5 stay zero. Only the axial components at indices 0-2 and 6-8 are added, and
-    ' those at 6-8 are added to whatever v already holds.
     v(0) = 0R : v(1) = 0R : v(2) = 0R
     v(3) = 0R : v(4) = 0R : v(5) = 0R
+    v(6) = 0R : v(7) = 0R : v(8) = 0R : v(9) = 0R : v(10) = 0R : v(11) = 0R
     If Not m_len Is Nothing AndAlso
        m_E * m_A > 0R Then
       ' Equal and opposite forces of magnitude m_del*E*A act along the bar axis. For example,
