@@ -624,9 +624,7 @@ Public NotInheritable Class Fs3EleMollaNonLin
 
  Protected Friend Overrides ReadOnly Property NonLineare() As Boolean
   Get
-   ' Only the TX, TY and RZ curves make the element report itself nonlinear; the other three are
-   ' not consulted here.
-   Return m_ltx IsNot Nothing OrElse m_lty IsNot Nothing OrElse m_lrz IsNot Nothing
+   Return m_ltx IsNot Nothing OrElse m_lty IsNot Nothing OrElse m_ltz IsNot Nothing OrElse m_lrx IsNot Nothing OrElse m_lry IsNot Nothing OrElse m_lrz IsNot Nothing
   End Get
  End Property
 
