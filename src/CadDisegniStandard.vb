@@ -153,22 +153,26 @@ Namespace Cad.Std
                     dis.AggiungiSegmento(o + ax * t, o + ax * t + ay, String.Empty, Color.Gray)
                     dis.AggiungiSegmento(o + ay * t, o + ay * t + ax, String.Empty, Color.Gray)
                 End If
+                ' I valori all'origine partono dall'angolo verso l'interno, per non sovrapporsi
                 If i = 0 OrElse i = NDIV OrElse dg.ValoriIntermediX Then
                     Dim vx As Double = xmin + t * (xmax - xmin)
-                    dis.AggiungiTesto(o + ax * t, vx.ToString("N" & Math.Max(0, dg.NumeroDecimaliX)), angx, G2d.Allineamento.SottoCentro, String.Empty, Color.Black, istte_valori)
+                    Dim alx As G2d.Allineamento = If(i = 0, G2d.Allineamento.SottoDestra, If(i = NDIV, G2d.Allineamento.SottoSinistra, G2d.Allineamento.SottoCentro))
+                    dis.AggiungiTesto(o + ax * t, vx.ToString("N" & Math.Max(0, dg.NumeroDecimaliX)), angx, alx, String.Empty, Color.Black, istte_valori)
                 End If
                 If i = 0 OrElse i = NDIV OrElse dg.ValoriIntermediY Then
                     Dim vy As Double = ymin + t * (ymax - ymin)
-                    dis.AggiungiTesto(o + ay * t, vy.ToString("N" & Math.Max(0, dg.NumeroDecimaliY)), angy, G2d.Allineamento.SopraCentro, String.Empty, Color.Black, istte_valori)
+                    Dim aly As G2d.Allineamento = If(i = 0, G2d.Allineamento.SopraDestra, G2d.Allineamento.SopraCentro)
+                    dis.AggiungiTesto(o + ay * t, vy.ToString("N" & Math.Max(0, dg.NumeroDecimaliY)), angy, aly, String.Empty, Color.Black, istte_valori)
                 End If
             Next
             ' Linee dello zero, se cadono dentro il riquadro
             st.AttivaStileTratto(isttr_zero)
             If xmin < 0 AndAlso xmax > 0 Then dis.AggiungiSegmento(pg(0, ymin), pg(0, ymax), String.Empty, Color.Black)
             If ymin < 0 AndAlso ymax > 0 Then dis.AggiungiSegmento(pg(xmin, 0), pg(xmax, 0), String.Empty, Color.Black)
-            ' Titoli: sopra il riquadro, sotto i valori di x, a sinistra dei valori di y
+            ' Titoli: sopra il riquadro (oltre i testi su due righe dei pallini in cima), sotto i
+            ' valori di x, a sinistra dei valori di y
             If Not String.IsNullOrEmpty(dg.Titolo) Then
-                dis.AggiungiTesto(o + ay + ax * 0.5, dg.Titolo, angx, G2d.Allineamento.SopraCentro, String.Empty, Color.Black, istte_titolo)
+                dis.AggiungiTesto(o + ay + ax * 0.5 + uy * (2.5 * AltezzaTesto(dis, istte_serie)), dg.Titolo, angx, G2d.Allineamento.SopraCentro, String.Empty, Color.Black, istte_titolo)
             End If
             If Not String.IsNullOrEmpty(dg.TitoloX) Then
                 dis.AggiungiTesto(o + ax * 0.5 - uy * (2.0 * hval), dg.TitoloX, angx, G2d.Allineamento.SottoCentro, String.Empty, Color.Black, istte_titolox)

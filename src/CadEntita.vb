@@ -169,7 +169,7 @@ Friend MustInherit Class CadEntita
                     Larghezza = Math.Max(Larghezza, Larghezze(i))
                 Next
             End Using
-            Altezza = AltezzaRiga * Righe.Length
+            Me.Altezza = AltezzaRiga * Righe.Length
         End Sub
         Friend Shared Function CreaFont(ByVal nome As String, ByVal em As Single) As Font
             Try
