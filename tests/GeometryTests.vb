@@ -1,0 +1,221 @@
+Imports System.Xml
+
+''' <summary>J14-J19: geometria piana, contorni e DXF, fisica del moto, lettori di file ASCII.</summary>
+Public Class GeometryTests
+
+    Private Shared Function Poligono(ParamArray xy() As Double) As G2dPoligono
+        Dim p As New G2dPoligono()
+        For i As Integer = 0 To xy.Length - 1 Step 2
+            p.Aggiungi(New G2dPunto(xy(i), xy(i + 1)))
+        Next
+        Return p
+    End Function
+
+    Private Shared Function Area(p As G2dPoligono) As Double
+        Dim a As Double = 0
+        For i As Integer = 0 To p.NumVertici - 1
+            a += p.Vertice(i).x * p.Vertice(i + 1).y - p.Vertice(i + 1).x * p.Vertice(i).y
+        Next
+        Return a / 2
+    End Function
+
+    Private Shared Function InXml(o As IXmlConvertibile) As String
+        Dim sw As New StringWriter()
+        Using wrt As XmlWriter = XmlWriter.Create(sw)
+            o.ConvertiInXml(wrt, "urn:midevan")
+        End Using
+        Return sw.ToString()
+    End Function
+
+    Private Shared Sub DaXml(o As IXmlConvertibile, xml As String)
+        Using rdr As XmlReader = XmlReader.Create(New StringReader(xml))
+            rdr.MoveToContent()
+            o.ConvertiDaXml(rdr, "urn:midevan")
+        End Using
+    End Sub
+
+    ''' <summary>J14: un quadrato tagliato da una retta verticale dà due rettangoli; lo stato torna uguale da XML.</summary>
+    <Fact>
+    Public Sub TagliaQuadratoInDue()
+        Dim tp As New G2dTagliaPoligono()
+        tp.Taglia(Poligono(0, 0, 2, 0, 2, 2, 0, 2), New G2dPunto(0.5, -1), New G2dVettore(0, 1))
+
+        Assert.Equal(2, tp.NumeroPoligoni)
+        Dim aree As New List(Of Double)
+        For i As Integer = 0 To 1
+            Assert.Equal(4, tp.Poligono(i).NumVertici)
+            aree.Add(Math.Abs(Area(tp.Poligono(i))))
+        Next
+        aree.Sort()
+        Assert.Equal(1.0, aree(0), 9)
+        Assert.Equal(3.0, aree(1), 9)
+
+        Dim letto As New G2dTagliaPoligono()
+        DaXml(letto, InXml(tp))
+        Assert.True(letto = tp)
+    End Sub
+
+    ''' <summary>J15: un poligono concavo di n vertici, in entrambi i versi, dà n - 2 triangoli che ne coprono l'area.</summary>
+    <Fact>
+    Public Sub TriangolaPoligonoConcavo()
+        Dim ccw As G2dPoligono = Poligono(0, 0, 4, 0, 4, 3, 2, 1, 0, 3, -1, 1)
+        Dim cw As G2dPoligono = Poligono(0, 3, 2, 1, 4, 3, 4, 0, 0, 0, -1, 1)
+        For Each pol As G2dPoligono In {ccw, cw}
+            Dim tri As New G2dTriPolIndici()
+            tri.Suddividi(pol)
+            Assert.Equal(pol.NumVertici - 2, tri.NumTriangoli)
+            Dim somma As Double = 0
+            For i As Integer = 0 To tri.NumTriangoli - 1
+                Dim p0, p1, p2 As G2dPunto
+                tri.Triangolo(i, p0, p1, p2)
+                Dim a As Double = G2d.AreaTriangolo2(p0, p1, p2) / 2
+                Assert.True(Math.Sign(a) = Math.Sign(Area(pol)))
+                somma += Math.Abs(a)
+            Next
+            Assert.Equal(Math.Abs(Area(pol)), somma, 9)
+        Next
+    End Sub
+
+    ''' <summary>J16: contorno attorno a un punto da quattro segmenti sciolti che si incrociano, poi esportazione DXF.</summary>
+    <Fact>
+    Public Sub ContornoDaSegmentiEDxf()
+        Dim tc As New G2dTrovaContorno()
+        tc.Aggiungi(New G2dPunto(-1, 0), New G2dPunto(5, 0))
+        tc.Aggiungi(New G2dPunto(5, 4), New G2dPunto(-1, 4))
+        tc.Aggiungi(New G2dPunto(0, 5), New G2dPunto(0, -1))
+        tc.Aggiungi(New G2dPunto(4, -1), New G2dPunto(4, 5))
+        tc.PuntoDiCalcolo = New G2dPunto(2, 2)
+
+        Assert.True(tc.Calcola())
+        Dim pol As G2dPoligono = tc.PoligonoCalcolato
+        Assert.Equal(4, pol.NumVertici)
+        Assert.Equal(16.0, Area(pol), 9)
+        For i As Integer = 0 To 3
+            Assert.Contains(pol.Vertice(i), {New G2dPunto(0, 0), New G2dPunto(4, 0), New G2dPunto(4, 4), New G2dPunto(0, 4)})
+        Next
+
+        Dim fn As String = Path.GetTempFileName()
+        tc.EsportaDxf(fn)
+        Dim righe As String() = File.ReadAllLines(fn).Select(Function(s) s.Trim()).ToArray()
+        Assert.Equal(6, righe.Count(Function(s) s = "LINE"))
+        Assert.Equal(1, righe.Count(Function(s) s = "POLYLINE"))
+        Assert.Equal(4, righe.Count(Function(s) s = "VERTEX"))
+        Assert.Contains("Poligono", righe)
+        Assert.Equal("EOF", righe.Last())
+        File.Delete(fn)
+    End Sub
+
+    ''' <summary>Sottoclasse come quella di un chiamante, per leggere i risultati Protected del lettore ASC.</summary>
+    Private Class LettoreAsc
+        Inherits DtmAscLettore
+        Public Esito As Boolean? = Nothing
+        Public Function Punto(ir As Integer, ic As Integer) As G3dPunto
+            Return LeggiPunto(ir, ic)
+        End Function
+        Public Function ZMin() As Double
+            Return ZMinNoNoData(0.001)
+        End Function
+        Protected Overrides Sub ConclusaLettura(rl As Boolean)
+            Esito = rl
+        End Sub
+    End Class
+
+    ''' <summary>J18: griglia ASCII letta in punti relativi alla griglia; un valore non numerico fa fallire la lettura.</summary>
+    <Fact>
+    Public Sub LeggeGrigliaAsc()
+        Dim fn As String = Path.GetTempFileName()
+        File.WriteAllText(fn, "ncols 3" & vbLf & "nrows 2" & vbLf & "xllcorner 100" & vbLf & "yllcorner 200" & vbLf &
+                              "cellsize 10" & vbLf & "NODATA_value -9999" & vbLf & "1 2 3" & vbLf & "4 -9999 0.5" & vbLf)
+        Dim l As New LettoreAsc()
+        Assert.True(l.ApriFileAsc(fn))
+        Assert.Equal(New G3dPunto(0, 10, 1), l.Punto(0, 0))
+        Assert.Equal(New G3dPunto(20, 0, 0.5), l.Punto(1, 2))
+        Assert.Equal(0.5, l.ZMin())
+
+        File.WriteAllText(fn, "ncols 2" & vbLf & "nrows 1" & vbLf & "xllcorner 0" & vbLf & "yllcorner 0" & vbLf &
+                              "cellsize 1" & vbLf & "NODATA_value -1" & vbLf & "1 x" & vbLf)
+        Dim m As New LettoreAsc()
+        Assert.False(m.ApriFileAsc(fn))
+        Assert.False(m.Esito.Value)
+        File.Delete(fn)
+    End Sub
+
+    ''' <summary>J17: caduta libera da 10 m: posizione dopo 1 s e istante di arrivo al suolo come da formula chiusa.</summary>
+    <Fact>
+    Public Sub CadutaLibera()
+        Dim p0 As New G3dPunto(1, 2, 10)
+        Dim g As New G3dVettore(0, 0, -Fis.gn)
+        Dim p As G3dPunto = Fis.MotoUniAccelerato(p0, G3dVettore.Zero, g, 1.0)
+        Assert.Equal(10 - Fis.gn / 2, p.z, 12)
+        Assert.Equal(1.0, p.x, 12)
+
+        Dim t0, t1 As Double
+        Assert.Equal(2, Fis.MotoUniAcceleratoIntersecaPiano(p0, G3dVettore.Zero, g, G3dPunto.Zero, G3dVettore.VersoreKz, t0, t1))
+        Assert.Equal(Math.Sqrt(2 * 10 / Fis.gn), Math.Max(t0, t1), 9)
+    End Sub
+
+    ''' <summary>J17: scorrimento su un piano inclinato 3:4 fino a una retta (con attrito) e fino al bordo di un triangolo (senza).</summary>
+    <Fact>
+    Public Sub ScorrimentoSuPianoInclinato()
+        ' Retta x = 4 raggiunta dopo 5 m lungo la pendenza, accelerazione g (sin - tan(fi) cos)
+        Dim t0, t1 As Double
+        Dim n As Integer = Fis.MotoScorrimentoIntersecaRetta(G2dPunto.Zero, G2dVettore.Zero, New G2dVettore(0, -Fis.gn),
+                                                             G2dPunto.Zero, New G2dPunto(4, -3), New G2dPunto(4, 0), G2dVettore.VersoreJy, 10.0, t0, t1)
+        Dim acc As Double = Fis.gn * (0.6 - Math.Tan(10 * Math.PI / 180) * 0.8)
+        Assert.Equal(2, n)
+        Assert.Equal(Math.Sqrt(2 * 5 / acc), Math.Max(t0, t1), 9)
+
+        ' Triangolo nel piano di normale (0.6, 0, 0.8): dal punto interno il corpo scende di 2.75 m fino all'ipotenusa
+        Dim pu As G3dPunto, vu As G3dVettore, wu, tu As Double
+        Dim r As Integer = Fis.MotoScorrimento(New G3dPunto(0.8, 1, -0.6), G3dVettore.Zero, 0, New G3dVettore(0, 0, -Fis.gn),
+                                               G3dPunto.Zero, New G3dPunto(4, 0, -3), New G3dPunto(0, 4, 0), 0, 0, 0, 0, pu, vu, wu, tu, 0.00000001)
+        Assert.True(r >= 3)
+        Assert.Equal(3.0, pu.x, 9)
+        Assert.Equal(-2.25, pu.z, 9)
+        Assert.Equal(Math.Sqrt(2 * 2.75 / (0.6 * Fis.gn)), tu, 9)
+    End Sub
+
+    ''' <summary>Sottoclasse come quella di un chiamante, per leggere i risultati Protected del lettore XYZ.</summary>
+    Private Class LettoreXyz
+        Inherits XyzAscLettore
+        Public Sub New()
+            MyBase.New(0.001)
+        End Sub
+        Public Function Griglia() As Double()()
+            Return {PtX, PtY}
+        End Function
+        Public Function Quota(ir As Integer, ic As Integer, ByRef z As Double) As Boolean
+            Dim p As G3dPunto
+            Dim ok As Boolean = LeggiPunto(ir, ic, p)
+            z = p.z
+            Return ok
+        End Function
+        Public ReadOnly Property QuotaMin As Double
+            Get
+                Return Zmin
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>J19: punti XYZ ordinati in griglia (ascisse entro la precisione unite, nodo mancante segnalato); una riga di due colonne fa fallire la lettura.</summary>
+    <Fact>
+    Public Sub LeggePuntiXyz()
+        Dim fn As String = Path.GetTempFileName()
+        File.WriteAllText(fn, "X;Y;Z" & vbLf & "10;0;2" & vbLf & "0;0;1" & vbLf & "20;0;5" & vbLf &
+                              "0;20;3" & vbLf & "10.0004;20;4" & vbLf)
+        Dim l As New LettoreXyz()
+        Assert.True(l.ApriFileXyz(fn))
+        Assert.Equal({0.0, 10.0, 20.0}, l.Griglia()(0))
+        Assert.Equal({0.0, 20.0}, l.Griglia()(1))
+        Dim z As Double
+        Assert.True(l.Quota(1, 1, z))
+        Assert.Equal(4.0, z)
+        Assert.False(l.Quota(1, 2, z))
+        Assert.Equal(1.0, l.QuotaMin)
+
+        File.WriteAllText(fn, "0 0" & vbLf & "1 1" & vbLf)
+        Assert.False(New LettoreXyz().ApriFileXyz(fn))
+        File.Delete(fn)
+    End Sub
+
+End Class
