@@ -48,6 +48,23 @@ Public Class RelTabCella
         m_testo.Append(testo)
     End Sub
 
+    ''' <summary>
+    ''' Aggiunge il simbolo dell'unità della grandezza g nel sistema s.
+    ''' </summary>
+    Public Sub Inserisci(ByVal g As UMisGrandezza, ByVal s As UMisSistema, ByVal opz As UMis.OpzTestoSimbolo)
+        m_testo.Append(g.Nome)
+    End Sub
+
+    ''' <summary>
+    ''' Aggiunge il valore v (nell'unità di base della dimensione di g) convertito nell'unità di g,
+    ''' se la sua conversione è lineare, e scritto secondo opz.
+    ''' </summary>
+    Public Sub Inserisci(ByVal v As Double, ByVal g As UMisGrandezza, ByVal s As UMisSistema, ByVal opz As UMis.OpzTestoNumero)
+        If opz Is Nothing Then opz = New UMis.OpzTestoNumero
+        If g.TipoDimensione = UMis.TipoDimensione.Lineare Then v /= g.Fattore
+        m_testo.Append(opz.Testo(v))
+    End Sub
+
     Friend Sub ScriviHtml(ByVal sb As Text.StringBuilder)
         sb.Append("<td")
         If m_ic > 1 Then sb.AppendFormat(" colspan=""{0}""", m_ic)
