@@ -61,6 +61,13 @@ Public Class SectionsTests
         Vicino(313338.2, ra.TensioneMassima, 0.001)
         Vicino(-72570.9, ra.TensioneMinima, 0.001)
         Assert.False(ra.TensAmmRispettata())
+
+        ' Momento negativo: stato speculare, stesse tensioni estreme.
+        Dim ris2 As New SezInsRisVerMNTA()
+        Assert.True(Sez.CalcolaDefoSezRettaTA(B, H, Barre(2, 2), cls, acc, 0, -80, ris2))
+        Vicino(-ris.DefoSezione.MuX, ris2.DefoSezione.MuX, 0.001)
+        Vicino(-8053.97, ris2("C25").TensioneMinima, 0.001)
+        Vicino(313338.2, ris2("B450").TensioneMassima, 0.001)
     End Sub
 
     <Fact>
@@ -82,6 +89,14 @@ Public Class SectionsTests
         Vicino(-210000.0, ra.TensioneMinima, 0.001)
         Assert.True(ra.DefoLimInfRispettata())
         Assert.True(ra.DefoLimSupRispettata())
+
+        ' Con un momento le curvature per M e -M sono opposte.
+        Dim rp As New SezInsRisVerMNSLU(), rn As New SezInsRisVerMNSLU()
+        Assert.True(Sez.CalcolaDefoSezRettaSLU(B, H, Barre(2, 2), cls, acc, -1857.64, 60, rp))
+        Assert.True(Sez.CalcolaDefoSezRettaSLU(B, H, Barre(2, 2), cls, acc, -1857.64, -60, rn))
+        Assert.True(rp.DefoSezione.MuX > 0)
+        Vicino(-rp.DefoSezione.MuX, rn.DefoSezione.MuX, 0.001)
+        Vicino(rp.DefoSezione.LambdaZ, rn.DefoSezione.LambdaZ, 0.001)
 
         ' Oltre la resistenza (fcd b h + fyd As = 2616.7 kN) non c'e' equilibrio: False, ris invariato.
         Dim ris2 As New SezInsRisVerMNSLU()
