@@ -579,7 +579,7 @@ Public NotInheritable Class Fs2EleMollaNonLin
                         rdr.Read()
                         If rdr.Depth <= d Then Return
                     Loop
-                    m_ltx.ConvertiDaXml(rdr, ns_uri)
+                    m_ltx = New MatFunLineaSpezzata() : m_ltx.ConvertiDaXml(rdr, ns_uri)
                 End If
 
                 If Not ltynull Then
@@ -587,7 +587,7 @@ Public NotInheritable Class Fs2EleMollaNonLin
                         rdr.Read()
                         If rdr.Depth <= d Then Return
                     Loop
-                    m_lty.ConvertiDaXml(rdr, ns_uri)
+                    m_lty = New MatFunLineaSpezzata() : m_lty.ConvertiDaXml(rdr, ns_uri)
                 End If
 
                 If Not lrznull Then
@@ -595,7 +595,7 @@ Public NotInheritable Class Fs2EleMollaNonLin
                         rdr.Read()
                         If rdr.Depth <= d Then Return
                     Loop
-                    m_lrz.ConvertiDaXml(rdr, ns_uri)
+                    m_lrz = New MatFunLineaSpezzata() : m_lrz.ConvertiDaXml(rdr, ns_uri)
                 End If
 
                 If Not ptxnull Then
@@ -603,7 +603,7 @@ Public NotInheritable Class Fs2EleMollaNonLin
                         rdr.Read()
                         If rdr.Depth <= d Then Return
                     Loop
-                    m_ptx.ConvertiDaXml(rdr, ns_uri)
+                    m_ptx = New MatFunLineaSpezzata.Posizione() : m_ptx.ConvertiDaXml(rdr, ns_uri)
                 End If
 
                 If Not ptynull Then
@@ -611,7 +611,7 @@ Public NotInheritable Class Fs2EleMollaNonLin
                         rdr.Read()
                         If rdr.Depth <= d Then Return
                     Loop
-                    m_pty.ConvertiDaXml(rdr, ns_uri)
+                    m_pty = New MatFunLineaSpezzata.Posizione() : m_pty.ConvertiDaXml(rdr, ns_uri)
                 End If
 
                 If Not prznull Then
@@ -619,7 +619,7 @@ Public NotInheritable Class Fs2EleMollaNonLin
                         rdr.Read()
                         If rdr.Depth <= d Then Return
                     Loop
-                    m_prz.ConvertiDaXml(rdr, ns_uri)
+                    m_prz = New MatFunLineaSpezzata.Posizione() : m_prz.ConvertiDaXml(rdr, ns_uri)
                 End If
 
                 ' Brings the reader back to this element's depth before returning.
