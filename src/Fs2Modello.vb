@@ -88,6 +88,7 @@ Public NotInheritable Class Fs2Modello
         ' Built from the copied typed lists and sorted by Id rather than taken from m.m_ele, so it
         ' refers to the new element objects.
         Me.RicostruisciElencoGlobale()
+        Me.AssegnaIndiciNodiElementi(m.LeggiIndiciNodiElementi())
 
     End Sub
 
