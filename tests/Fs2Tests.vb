@@ -68,10 +68,12 @@ Public Class Fs2Tests
         n2.AggiungiForze(0, -10, 0)
         Assert.Equal(0, m.Controlla())
 
-        ' Copia e XML (con un carico sulla trave): risolti danno gli stessi risultati
+        ' Copia e XML (con un carico sulla trave): uguali, e risolti danno gli stessi risultati
         Dim mc As Fs2Modello = ConCarico(m, "T1", New Fs2CarAstaTrapezioYLoc(-2, -4))
         Dim c As Fs2Modello = mc.Clone()
         Dim x As Fs2Modello = DaXml(InXml(mc))
+        Assert.True(c = mc)
+        Assert.True(x = mc)
         Dim s As New Fs2Solutore
         For Each r As Fs2Modello In {c, x, mc}
             s.Calcola(r)
