@@ -862,6 +862,11 @@ Public Module AppComandiStandard
             ' Default coordinate separators are space, comma and semicolon.
             Me.New(c, x0, y0, New Char() {" "c, ","c, ";"c})
         End Sub
+        Public Sub New(ByVal c As CtrMiniCad, ByVal x0 As Double, ByVal y0 As Double, ByVal sep As Char())
+            m_cad = c
+            m_p0 = New G2dPunto(x0, y0)
+            m_sep = sep
+        End Sub
         Public Overrides ReadOnly Property Nome As String
             Get
                 Return "Sposta Nodi"

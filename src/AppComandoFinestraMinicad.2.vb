@@ -55,7 +55,7 @@ Public MustInherit Class AppComandoFinestraSegmentoMinicad
     End Property
     Public ReadOnly Property PuntoReale1() As G2dPunto
         Get
-            Return m_d.PuntoReale0
+            Return m_d.PuntoReale1
         End Get
     End Property
     Public ReadOnly Property PuntoReale2() As G2dPunto
@@ -415,7 +415,7 @@ Public MustInherit Class AppComandoTestoFinestraMinicad
     End Property
     Public ReadOnly Property PuntoReale1() As G2dPunto
         Get
-            Return m_d.PuntoReale0
+            Return m_d.PuntoReale1
         End Get
     End Property
     Protected ReadOnly Property PuntoRealeInfSin() As G2dPunto

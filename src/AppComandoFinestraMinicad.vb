@@ -49,7 +49,7 @@ Public MustInherit Class AppComandoFinestraMinicad
 
     Public ReadOnly Property PuntoReale1() As G2dPunto
         Get
-            Return m_d.PuntoReale0
+            Return m_d.PuntoReale1
         End Get
     End Property
 

@@ -334,7 +334,7 @@ Imports MideVan.Base
                 m_EventsOff = False
             End If
             ' Escape
-        ElseIf e.KeyChar = ControlChars.Esc Then
+        ElseIf e.KeyChar = ChrW(27) Then
             ' Escape never adds to the list. It only raises its event and optionally clears.
             e.Handled = True
             ' Evento di esc.
