@@ -55,6 +55,24 @@ Public Class GeometryTests
         Assert.True(letto = tp)
     End Sub
 
+    ''' <summary>J14: una U oraria tagliata fra i bracci dà tre pezzi; una diagonale per due vertici dà due triangoli; una retta sul lato superiore non taglia.</summary>
+    <Fact>
+    Public Sub TagliaConcavoEPerVertici()
+        Dim tp As New G2dTagliaPoligono()
+        tp.Taglia(Poligono(0, 3, 1, 3, 1, 1, 2, 1, 2, 3, 3, 3, 3, 0, 0, 0), New G2dPunto(0, 2), G2dVettore.VersoreIx)
+        Assert.Equal(3, tp.NumeroPoligoni)
+        Assert.Equal({1.0, 1.0, 5.0}, Enumerable.Range(0, 3).Select(Function(i) Math.Abs(Area(tp.Poligono(i)))).OrderBy(Function(a) a).ToArray())
+
+        Dim quadrato As G2dPoligono = Poligono(0, 0, 2, 0, 2, 2, 0, 2)
+        tp.Taglia(quadrato, G2dPunto.Zero, New G2dVettore(1, 1))
+        Assert.Equal(2, tp.NumeroPoligoni)
+        Assert.Equal(3, tp.Poligono(0).NumVertici)
+        Assert.Equal(2.0, Math.Abs(Area(tp.Poligono(0))), 9)
+
+        tp.Taglia(quadrato, New G2dPunto(0, 2), G2dVettore.VersoreIx)
+        Assert.Equal(0, tp.NumeroPoligoni)
+    End Sub
+
     ''' <summary>J15: un poligono concavo di n vertici, in entrambi i versi, dà n - 2 triangoli che ne coprono l'area.</summary>
     <Fact>
     Public Sub TriangolaPoligonoConcavo()
@@ -103,6 +121,16 @@ Public Class GeometryTests
         Assert.Contains("Poligono", righe)
         Assert.Equal("EOF", righe.Last())
         File.Delete(fn)
+    End Sub
+
+    ''' <summary>J16: un punto senza segmenti alla sua destra non ha contorno; il poligono calcolato resta vuoto.</summary>
+    <Fact>
+    Public Sub ContornoSenzaSegmentiADestraFallisce()
+        Dim tc As New G2dTrovaContorno()
+        tc.Aggiungi(New List(Of G2dPunto) From {New G2dPunto(0, 0), New G2dPunto(4, 0), New G2dPunto(4, 4), New G2dPunto(0, 4), New G2dPunto(0, 0)})
+        tc.PuntoDiCalcolo = New G2dPunto(6, 2)
+        Assert.False(tc.Calcola())
+        Assert.Equal(0, tc.PoligonoCalcolato.NumVertici)
     End Sub
 
     ''' <summary>Sottoclasse come quella di un chiamante, per leggere i risultati Protected del lettore ASC.</summary>
