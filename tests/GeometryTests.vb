@@ -1,5 +1,3 @@
-Imports System.Xml
-
 ''' <summary>J14-J19: geometria piana, contorni e DXF, fisica del moto, lettori di file ASCII.</summary>
 Public Class GeometryTests
 
@@ -21,14 +19,14 @@ Public Class GeometryTests
 
     Private Shared Function InXml(o As IXmlConvertibile) As String
         Dim sw As New StringWriter()
-        Using wrt As XmlWriter = XmlWriter.Create(sw)
+        Using wrt As Xml.XmlWriter = Xml.XmlWriter.Create(sw)
             o.ConvertiInXml(wrt, "urn:midevan")
         End Using
         Return sw.ToString()
     End Function
 
     Private Shared Sub DaXml(o As IXmlConvertibile, xml As String)
-        Using rdr As XmlReader = XmlReader.Create(New StringReader(xml))
+        Using rdr As Xml.XmlReader = Xml.XmlReader.Create(New StringReader(xml))
             rdr.MoveToContent()
             o.ConvertiDaXml(rdr, "urn:midevan")
         End Using
