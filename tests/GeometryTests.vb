@@ -25,8 +25,8 @@ Public Class GeometryTests
         Return sw.ToString()
     End Function
 
-    Private Shared Sub DaXml(o As IXmlConvertibile, xml As String)
-        Using rdr As Xml.XmlReader = Xml.XmlReader.Create(New StringReader(xml))
+    Private Shared Sub DaXml(o As IXmlConvertibile, testo As String)
+        Using rdr As Xml.XmlReader = Xml.XmlReader.Create(New StringReader(testo))
             rdr.MoveToContent()
             o.ConvertiDaXml(rdr, "urn:midevan")
         End Using
