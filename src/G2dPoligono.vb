@@ -121,6 +121,83 @@ Public Class G2dPoligono
     End Function
 #End Region
 
+#Region "Diagrammi"
+    ''' <summary>
+    ''' Diagramma lineare di un carico trapezio da q0 (in p0) a q1 (in p1), riportato sulla normale
+    ''' sinistra di p0->p1 (p1-p0 ruotato di +90 gradi), in una fascia di altezza scala: il campo fra
+    ''' min(q0, q1, 0) e max(q0, q1, 0) occupa scala (con valori di un solo segno max(|q0|,|q1|) vale scala);
+    ''' con AllinVert.Positivo il minimo cade sulla linea p0->p1. Nothing se non c'e' niente da disegnare.
+    ''' </summary>
+    Public Shared Function DiagrammaLineare(ByVal p0 As G2dPunto, ByVal p1 As G2dPunto, ByVal q0 As Double, ByVal q1 As Double, ByVal scala As Double, ByVal al As G2d.AllinVert) As G2dPoligono
+        Dim x() As Double = {0.0, (p1 - p0).Modulo}
+        Dim q() As Double = {q0, q1}
+        Return DiagrammaLineare(p0, p1, x, q, scala, False, al)
+    End Function
+
+    ''' <summary>
+    ''' Diagramma lineare a tratti: il punto i sta all'ascissa x(i) (distanza da p0 lungo p0->p1) e
+    ''' dista q(i)*scalaPos (q(i) &gt;= 0) o q(i)*scalaNeg (q(i) &lt; 0) dalla linea dello zero, sulla
+    ''' normale sinistra di p0->p1. Con AllinVert.Centrato la linea dello zero e' p0->p1; con Positivo
+    ''' e' spostata in modo che il punto piu' basso (o lo zero) cada su p0->p1.
+    ''' Il poligono va dalla linea dello zero ai valori e ritorna; Nothing se non c'e' niente da disegnare.
+    ''' </summary>
+    Public Shared Function DiagrammaLineare(ByVal p0 As G2dPunto, ByVal p1 As G2dPunto, ByVal x() As Double, ByVal q() As Double, ByVal scalaPos As Double, ByVal scalaNeg As Double, ByVal al As G2d.AllinVert) As G2dPoligono
+        Dim u As G2dVettore = p1 - p0
+        If u.Modulo = 0.0 OrElse x Is Nothing OrElse q Is Nothing Then Return Nothing
+        Dim n As Integer = Math.Min(x.Length, q.Length)
+        If n = 0 Then Return Nothing
+        Dim d(n - 1) As Double
+        Dim dmin As Double = 0.0
+        Dim dmax As Double = 0.0
+        For i As Integer = 0 To n - 1
+            If q(i) >= 0.0 Then
+                d(i) = q(i) * scalaPos
+            Else
+                d(i) = q(i) * scalaNeg
+            End If
+            dmin = Math.Min(dmin, d(i))
+            dmax = Math.Max(dmax, d(i))
+        Next
+        If dmin = 0.0 AndAlso dmax = 0.0 Then Return Nothing
+        ' linea dello zero: con Positivo il punto piu' basso cade sulla linea di base
+        Dim z As Double = 0.0
+        If al = G2d.AllinVert.Positivo Then z = -dmin
+        u.Versore()
+        Dim nr As G2dVettore = u.Ruotato90a()
+        Dim pol As New G2dPoligono()
+        pol.Aggiungi(p0 + nr * z)
+        For i As Integer = 0 To n - 1
+            pol.Aggiungi(p0 + u * x(i) + nr * (z + d(i)))
+        Next
+        pol.Aggiungi(p0 + u * x(n - 1) + nr * z)
+        Return pol
+    End Function
+
+    ''' <summary>
+    ''' Diagramma lineare a tratti adattato a una fascia di altezza scala: il campo fra min(q, 0) e
+    ''' max(q, 0) occupa scala; con AllinVert.Positivo min(q, 0) cade sulla linea p0->p1 e la figura
+    ''' sta dal lato positivo; inverti cambia il segno dei valori (momenti dal lato teso).
+    ''' Nothing se non c'e' niente da disegnare.
+    ''' </summary>
+    Public Shared Function DiagrammaLineare(ByVal p0 As G2dPunto, ByVal p1 As G2dPunto, ByVal x() As Double, ByVal q() As Double, ByVal scala As Double, ByVal inverti As Boolean, ByVal al As G2d.AllinVert) As G2dPoligono
+        If x Is Nothing OrElse q Is Nothing Then Return Nothing
+        Dim n As Integer = Math.Min(x.Length, q.Length)
+        If n = 0 Then Return Nothing
+        Dim v(n - 1) As Double
+        Dim vmin As Double = 0.0
+        Dim vmax As Double = 0.0
+        For i As Integer = 0 To n - 1
+            v(i) = q(i)
+            If inverti Then v(i) = -v(i)
+            vmin = Math.Min(vmin, v(i))
+            vmax = Math.Max(vmax, v(i))
+        Next
+        If vmax = vmin Then Return Nothing
+        Dim f As Double = scala / (vmax - vmin)
+        Return DiagrammaLineare(p0, p1, x, v, f, f, al)
+    End Function
+#End Region
+
 #Region "IXmlConvertibile"
     ''' <summary>
     '''   Converte in XML: un elemento con un G2dPunto per vertice
