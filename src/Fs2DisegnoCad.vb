@@ -2812,7 +2812,7 @@ Public Class Fs2DisegnoCad
         If Not opz.NascondiInformazioni Then
             AttivaStileTestoNodo(ind, _
                                  dis)
-            Dim tes As New Text.StringBuilder
+            Dim tes As New System.Text.StringBuilder
             tes.AppendLine("Nodo")
             tes.AppendFormat("Id: {0}{1}", _
                              n.Id, _
@@ -2942,7 +2942,7 @@ Public Class Fs2DisegnoCad
         If Not opz.NascondiInformazioni Then
             AttivaStileTestoEleMolla(ind, _
                                      dis)
-            Dim tes As New Text.StringBuilder
+            Dim tes As New System.Text.StringBuilder
             If TypeOf e Is Fs2EleMolla Then
                 tes.AppendLine("Molla")
             ElseIf TypeOf e Is Fs2EleMollaNonLin Then
@@ -3016,7 +3016,7 @@ Public Class Fs2DisegnoCad
             Dim an As Double
             Dim cn As G2dPunto
 
-            Dim tes As New Text.StringBuilder
+            Dim tes As New System.Text.StringBuilder
             If TypeOf e Is Fs2EleAsta Then
                 tes.AppendLine("Asta")
             ElseIf TypeOf e Is Fs2EleAstaNonLin Then
@@ -3096,7 +3096,7 @@ Public Class Fs2DisegnoCad
             Dim an As Double
             Dim cn As G2dPunto
 
-            Dim tes As New Text.StringBuilder
+            Dim tes As New System.Text.StringBuilder
             tes.AppendLine("Trave")
             tes.AppendFormat("Id: {0}{1}", _
                              e.Id, _
@@ -3157,7 +3157,7 @@ Public Class Fs2DisegnoCad
             Dim an As Double
             Dim cn As G2dPunto
 
-            Dim tes As New Text.StringBuilder
+            Dim tes As New System.Text.StringBuilder
             tes.AppendLine("TraveWinkler")
             tes.AppendFormat("Id: {0}{1}", _
                              e.Id, _
@@ -3216,9 +3216,9 @@ Public Class Fs2DisegnoCad
             Dim cn As G2dPunto = n.Coordinate
 
             For i = 0 To n.NumeroForze - 1
-                If n.Forza(i).ForzaX <> 0 OrElse n.Forza(i).ForzaY <> 0 Then
-                    Dim vett As New G2dVettore(n.Forza(i).ForzaX, _
-                                               n.Forza(i).ForzaY)
+                If n.Forze(i).ForzaX <> 0 OrElse n.Forze(i).ForzaY <> 0 Then
+                    Dim vett As New G2dVettore(n.Forze(i).ForzaX, _
+                                               n.Forze(i).ForzaY)
                     dis.AggiungiVettore(cn, _
                                         vett, _
                                         False, _
@@ -3241,9 +3241,9 @@ Public Class Fs2DisegnoCad
             Dim cn As G2dPunto = n.Coordinate
             For i = 0 To n.NumeroForze - 1
 
-                If n.Forza(i).CoppiaZ <> 0 Then
+                If n.Forze(i).CoppiaZ <> 0 Then
                     CadDisegniStandard.DisegnaCoppia(cn, _
-                                                     n.Forza(i).CoppiaZ, _
+                                                     n.Forze(i).CoppiaZ, _
                                                      0.75 * m_dim_cco, _
                                                      dis, _
                                                      dis.Stili.StileTrattoAttivo.Indice, _
