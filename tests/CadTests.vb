@@ -2,11 +2,11 @@ Imports System.Drawing
 Imports System.Windows.Forms
 
 ''' <summary>J13 e il controllo di disegno: grafici statistici in un disegno, CtrMiniCad che
-''' dipinge le sue entita', immagine di un disegno.</summary>
+''' dipinge le sue entita', vista, trappola, selezione e sue trasformazioni, immagine di un disegno.</summary>
 Public Class CadTests
 
     Private Shared Function Scuro(c As Color) As Boolean
-        Return c.R < 128 AndAlso c.G < 128 AndAlso c.B < 128
+        Return c.R < 160 AndAlso c.G < 160 AndAlso c.B < 160
     End Function
 
     ''' <summary>Vero se nel quadrato di lato 2r+1 attorno a p c'e' un pixel scuro.</summary>
@@ -14,6 +14,37 @@ Public Class CadTests
         For x As Integer = Math.Max(0, p.X - r) To Math.Min(bmp.Width - 1, p.X + r)
             For y As Integer = Math.Max(0, p.Y - r) To Math.Min(bmp.Height - 1, p.Y + r)
                 If Scuro(bmp.GetPixel(x, y)) Then Return True
+            Next
+        Next
+        Return False
+    End Function
+
+    ''' <summary>Controllo 200 x 200 con la vista a 1 pixel per unita' e l'origine al centro.</summary>
+    Private Shared Function MiniCad() As CtrMiniCad
+        Dim mc As New CtrMiniCad()
+        mc.Size = New Size(200, 200)
+        mc.CadVistaFinestra(-100, -100, 100, 100)
+        Return mc
+    End Function
+
+    Private Shared Function Immagine(mc As CtrMiniCad) As Bitmap
+        Dim bmp As New Bitmap(mc.Width, mc.Height)
+        mc.DrawToBitmap(bmp, New Rectangle(0, 0, mc.Width, mc.Height))
+        Return bmp
+    End Function
+
+    Private Shared Function ScuroIn(mc As CtrMiniCad, bmp As Bitmap, x As Double, y As Double) As Boolean
+        Return ScuroVicino(bmp, mc.CadPuntoFormDaReale(x, y), 1)
+    End Function
+
+    ''' <summary>Vero se lungo una linea orizzontale attorno al punto (x, y) del modello c'e' un pixel
+    ''' arancio, il colore (tratteggiato) dell'evidenziazione della selezione.</summary>
+    Private Shared Function Evidenziato(mc As CtrMiniCad, bmp As Bitmap, x As Double, y As Double) As Boolean
+        Dim p As Point = mc.CadPuntoFormDaReale(x, y)
+        For i As Integer = Math.Max(0, p.X - 7) To Math.Min(bmp.Width - 1, p.X + 7)
+            For j As Integer = Math.Max(0, p.Y - 2) To Math.Min(bmp.Height - 1, p.Y + 2)
+                Dim c As Color = bmp.GetPixel(i, j)
+                If c.R > 200 AndAlso c.G > 60 AndAlso c.G < 190 AndAlso c.B < 100 Then Return True
             Next
         Next
         Return False
@@ -29,27 +60,28 @@ Public Class CadTests
     End Function
 
     ''' <summary>Un CtrMiniCad adattato con CadVistaOttimizza dipinge le sue entita' dove la vista
-    ''' le pone, e lascia lo sfondo altrove.</summary>
+    ''' le pone; i retini riempiono, tranne quello di base e il retino 1, vuoto.</summary>
     <Fact>
     Public Sub MiniCadDipingeLeEntita()
-        Using cad As New CtrMiniCad()
-            cad.Size = New Size(300, 200)
-            cad.CadColoreSfondo = Color.White
-            cad.AggiungiSegmento(New G2dPunto(0, 0), New G2dPunto(100, 0), String.Empty, Color.Black)
-            cad.AggiungiCerchio(New G2dPunto(100, 50), 20, String.Empty, Color.Black)
-            cad.Stili.AggiungiStileRetino("Pieno", True).UsaRiempimento = True
-            cad.AggiungiPoligono(Quadrato(20, 30, 20), String.Empty, Color.Black)
-            cad.CadVistaOttimizza(10)
+        Using mc As New CtrMiniCad()
+            mc.Size = New Size(300, 200)
+            mc.CadColoreSfondo = Color.White
+            mc.AggiungiSegmento(New G2dPunto(0, 0), New G2dPunto(100, 0), String.Empty, Color.Black)
+            mc.AggiungiCerchio(New G2dPunto(100, 50), 20, String.Empty, Color.Black)
+            mc.Stili.AggiungiStileRetino("Pieno", True).UsaRiempimento = True
+            mc.AggiungiPoligono(Quadrato(20, 30, 20), String.Empty, Color.Black)
+            mc.Stili.AttivaStileRetino(1)
+            mc.AggiungiPoligono(Quadrato(50, 30, 20), String.Empty, Color.Black)
+            mc.CadVistaOttimizza(10)
 
-            Using bmp As New Bitmap(300, 200)
-                cad.DrawToBitmap(bmp, New Rectangle(0, 0, 300, 200))
-                Assert.True(ScuroVicino(bmp, cad.CadPuntoFormDaReale(50, 0), 1))
-                Assert.True(ScuroVicino(bmp, cad.CadPuntoFormDaReale(90, 50), 1))
-                ' Il quadrato e' riempito con la tinta nera di base del retino
-                Assert.True(Scuro(bmp.GetPixel(cad.CadPuntoFormDaReale(30, 40).X, cad.CadPuntoFormDaReale(30, 40).Y)))
-                ' L'interno del cerchio resta vuoto con il retino di base
-                Assert.False(ScuroVicino(bmp, cad.CadPuntoFormDaReale(100, 50), 2))
-                Assert.False(ScuroVicino(bmp, cad.CadPuntoFormDaReale(60, 40), 3))
+            Using bmp As Bitmap = Immagine(mc)
+                Assert.True(ScuroIn(mc, bmp, 50, 0))
+                ' Il diametro e' 20: il bordo del cerchio passa per (90, 50)
+                Assert.True(ScuroIn(mc, bmp, 90, 50))
+                Assert.False(ScuroVicino(bmp, mc.CadPuntoFormDaReale(100, 50), 3))
+                Assert.True(ScuroIn(mc, bmp, 30, 40))
+                Assert.True(ScuroIn(mc, bmp, 50, 40))
+                Assert.False(ScuroVicino(bmp, mc.CadPuntoFormDaReale(60, 40), 3))
             End Using
         End Using
     End Sub
@@ -65,6 +97,149 @@ Public Class CadTests
             Dim bmp As Bitmap = DirectCast(img, Bitmap)
             Assert.True(ScuroVicino(bmp, New Point(200, 100), 2))
             Assert.False(ScuroVicino(bmp, New Point(350, 50), 5))
+        End Using
+    End Sub
+
+    ''' <summary>Conversione modello-pixel dopo finestra, zoom, traslazione e adattamento a un
+    ''' rettangolo di pixel dato con i vertici in ordine qualsiasi.</summary>
+    <Fact>
+    Public Sub VistaFinestraZoomTraslazione()
+        Using mc As CtrMiniCad = MiniCad()
+            ' La finestra quadrata riempie il controllo: y del modello verso l'alto
+            Assert.Equal(New Point(100, 100), mc.CadPuntoFormDaReale(0, 0))
+            Assert.Equal(New Point(150, 50), mc.CadPuntoFormDaReale(50, 50))
+            mc.CadVistaTrasla(10, -5)
+            Assert.Equal(New Point(110, 95), mc.CadPuntoFormDaReale(0, 0))
+
+            mc.AggiungiSegmento(New G2dPunto(0, 0), New G2dPunto(40, 20), String.Empty, Color.Black)
+            mc.CadVistaOttimizza(180, 120, 20, 40)
+            Assert.Equal(New Point(20, 120), mc.CadPuntoFormDaReale(0, 0))
+            Assert.Equal(New Point(180, 40), mc.CadPuntoFormDaReale(40, 20))
+            ' Zoom 100 % = adattato al controllo (scala 5), con il centro della vista fermo
+            Assert.Equal(New Point(100, 100), mc.CadPuntoFormDaReale(20, 5))
+            mc.CadVistaScala(2.0)
+            Assert.Equal(New Point(100, 100), mc.CadPuntoFormDaReale(20, 5))
+            Assert.Equal(New Point(200, 100), mc.CadPuntoFormDaReale(30, 5))
+        End Using
+    End Sub
+
+    Private Class MiniCadMouse
+        Inherits CtrMiniCad
+        Public Ultimo As CtrMiniCad.ISCadMouseEventArgs
+        Public Mittente As Object
+        Public Sub New()
+            AddHandler ISCadMouseMove, Sub(s, e)
+                                           Mittente = s
+                                           Ultimo = e
+                                       End Sub
+        End Sub
+        Public Sub Muovi(x As Integer, y As Integer)
+            OnMouseMove(New MouseEventArgs(MouseButtons.None, 0, x, y, 0))
+        End Sub
+    End Class
+
+    ''' <summary>La trappola aggancia il punto chiave piu' vicino entro 6 pixel, poi le rette
+    ''' orizzontale e verticale per CadTrappolaPuntoChiave; altrimenti lascia il punto del mouse.</summary>
+    <Fact>
+    Public Sub TrappolaPuntiChiave()
+        Using mc As New MiniCadMouse()
+            mc.Size = New Size(200, 200)
+            mc.CadVistaFinestra(-100, -100, 100, 100)
+            mc.AggiungiSegmento(New G2dPunto(10, 10), New G2dPunto(60, 10), String.Empty, Color.Black)
+            mc.CadTrappolaPuntoChiave = New G2dPunto(-50, -50)
+
+            mc.Muovi(113, 88)
+            Assert.Same(mc, mc.Mittente)
+            Assert.Equal(New G2dPunto(13, 12), mc.Ultimo.PuntoReale)
+            Assert.Equal(New G2dPunto(10, 10), mc.Ultimo.TrappolaPuntoReale)
+            Assert.Equal(New Point(110, 90), mc.Ultimo.TrappolaPuntoMouse)
+            ' Punto medio del segmento
+            mc.Muovi(137, 92)
+            Assert.Equal(New G2dPunto(35, 10), mc.Ultimo.TrappolaPuntoReale)
+            ' Retta orizzontale per il punto chiave
+            mc.Muovi(0, 153)
+            Assert.Equal(New G2dPunto(-100, -50), mc.Ultimo.TrappolaPuntoReale)
+            mc.Muovi(20, 20)
+            Assert.Equal(mc.Ultimo.PuntoReale, mc.Ultimo.TrappolaPuntoReale)
+        End Using
+    End Sub
+
+    ''' <summary>Finestra: dentro seleziona solo le entita' interne, attraversa anche quelle tagliate
+    ''' dal bordo; il segmento toglie dalla selezione cio' che attraversa; l'eliminazione tocca solo
+    ''' le selezionate.</summary>
+    <Fact>
+    Public Sub SelezioneFinestraSegmentoElimina()
+        Using mc As CtrMiniCad = MiniCad()
+            mc.AggiungiSegmento(New G2dPunto(-40, 20), New G2dPunto(-10, 20), String.Empty, Color.Black)
+            mc.AggiungiSegmento(New G2dPunto(-40, -20), New G2dPunto(60, -20), String.Empty, Color.Black)
+
+            mc.CadSelCreaRettangolo(-50, -50, 0, 50, False, Cad.MCSelezione.Sostituisci)
+            Using bmp As Bitmap = Immagine(mc)
+                Assert.True(Evidenziato(mc, bmp, -25, 20))
+                Assert.False(Evidenziato(mc, bmp, -25, -20))
+            End Using
+            mc.CadSelCreaRettangolo(-50, -50, 0, 50, True, Cad.MCSelezione.Sostituisci)
+            Using bmp As Bitmap = Immagine(mc)
+                Assert.True(Evidenziato(mc, bmp, -25, 20))
+                Assert.True(Evidenziato(mc, bmp, -25, -20))
+            End Using
+            mc.CadSelCreaSegmento(30, -50, 30, 0, Cad.MCSelezione.Togli)
+            mc.CadSelEleElimina()
+            Using bmp As Bitmap = Immagine(mc)
+                Assert.False(ScuroIn(mc, bmp, -25, 20))
+                Assert.True(ScuroIn(mc, bmp, -25, -20))
+                Assert.False(Evidenziato(mc, bmp, -25, -20))
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>Copia e rotazione della selezione: la copia resta dove e' stata posta, la rotazione
+    ''' tocca solo gli originali ancora selezionati; gli altri livelli restano fuori.</summary>
+    <Fact>
+    Public Sub SelezioneCopiaRuotaLivelli()
+        Using mc As CtrMiniCad = MiniCad()
+            mc.AggiungiSegmento(New G2dPunto(10, 0), New G2dPunto(50, 0), String.Empty, Color.Black)
+            mc.AggiungiSegmento(New G2dPunto(-50, -60), New G2dPunto(-10, -60), "Quote", Color.Black)
+            Dim il As Integer = mc.CadLivelli.IndiceDi("quote")
+            Assert.Equal(1, il)
+
+            mc.CadSelTutti()
+            mc.CadSelCreaLivello(il, Cad.MCSelezione.Togli)
+            mc.CadSelEleDuplica(New G2dTrasf(0, 30), False)
+            mc.CadSelEleTrasforma(New G2dTrasf(Math.PI / 2, 0, 0))
+            mc.CadSelNessuno()
+            Using bmp As Bitmap = Immagine(mc)
+                Assert.True(ScuroIn(mc, bmp, 30, 30))
+                Assert.True(ScuroIn(mc, bmp, 0, 30))
+                Assert.False(ScuroIn(mc, bmp, 30, 0))
+                Assert.True(ScuroIn(mc, bmp, -30, -60))
+            End Using
+            mc.SvuotaLivelloAttivo()
+            Using bmp As Bitmap = Immagine(mc)
+                Assert.False(ScuroIn(mc, bmp, 30, 30))
+                Assert.True(ScuroIn(mc, bmp, -30, -60))
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>AggiungiVettore pone la punta in p; l'asta e' lunga ScalaAstaDaModulo volte il modulo,
+    ''' entro LunghezzaMinAsta e LunghezzaMaxAsta.</summary>
+    <Fact>
+    Public Sub VettoreConLaPuntaInP()
+        Using mc As CtrMiniCad = MiniCad()
+            Dim sv As CadStileVettore = mc.Stili.AggiungiStileVettore("F", 5, "Arial", True)
+            sv.ScalaAstaDaModulo = 2
+            sv.UsaLunghezzaMaxAsta = True
+            sv.LunghezzaMaxAsta = 40
+            sv.AdattaTesto = True
+            mc.AggiungiVettore(New G2dPunto(0, 50), New G2dVettore(0, -10), False, G2d.Allineamento.SopraCentro, String.Empty, Color.Black)
+            mc.AggiungiVettore(New G2dPunto(0, -50), New G2dVettore(100, 0), False, G2d.Allineamento.SopraCentro, String.Empty, Color.Black)
+            Using bmp As Bitmap = Immagine(mc)
+                Assert.True(ScuroIn(mc, bmp, 0, 60))
+                Assert.False(ScuroIn(mc, bmp, 0, 45))
+                Assert.True(ScuroIn(mc, bmp, -30, -50))
+                Assert.False(ScuroIn(mc, bmp, -45, -50))
+            End Using
         End Using
     End Sub
 
