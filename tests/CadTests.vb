@@ -59,6 +59,116 @@ Public Class CadTests
         Return q
     End Function
 
+    ''' <summary>Disegno che registra le entita' aggiunte (tipo, colore, testo) e le passa a un CadDisegno.</summary>
+    Private Class Registro
+        Implements ICadDisegno
+        Public ReadOnly Disegno As New CadDisegno()
+        Public ReadOnly Voci As New List(Of Tuple(Of String, Color, String))
+        Public Function Conta(tipo As String) As Integer
+            Return Voci.Where(Function(v) v.Item1 = tipo).Count()
+        End Function
+        Public Function Testi() As List(Of String)
+            Return Voci.Where(Function(v) v.Item3 IsNot Nothing).Select(Function(v) v.Item3).ToList()
+        End Function
+        Private Sub Voce(tipo As String, c As Color, Optional testo As String = Nothing)
+            Voci.Add(Tuple.Create(tipo, c, testo))
+        End Sub
+        Public ReadOnly Property Stili As CadStili Implements ICadDisegno.Stili
+            Get
+                Return Disegno.Stili
+            End Get
+        End Property
+        Public Sub SvuotaLivelloAttivo() Implements ICadDisegno.SvuotaLivelloAttivo
+            Disegno.SvuotaLivelloAttivo()
+        End Sub
+        Public Sub AggiungiSegmento(p0 As G2dPunto, p1 As G2dPunto, s As String, c As Color) Implements ICadDisegno.AggiungiSegmento
+            Voce("Segmento", c) : Disegno.AggiungiSegmento(p0, p1, s, c)
+        End Sub
+        Public Sub AggiungiCerchio(centro As G2dPunto, d As Double, s As String, c As Color) Implements ICadDisegno.AggiungiCerchio
+            Voce("Cerchio", c) : Disegno.AggiungiCerchio(centro, d, s, c)
+        End Sub
+        Public Sub AggiungiPolilinea(pl As G2dPolilinea, s As String, c As Color) Implements ICadDisegno.AggiungiPolilinea
+            Voce("Polilinea", c) : Disegno.AggiungiPolilinea(pl, s, c)
+        End Sub
+        Public Sub AggiungiPoligono(pg As G2dPoligono, s As String, c As Color) Implements ICadDisegno.AggiungiPoligono
+            Voce("Poligono", c) : Disegno.AggiungiPoligono(pg, s, c)
+        End Sub
+        Public Sub AggiungiPoligono(pg As G2dPoligono, s As String, c As Color, isttr As Integer, istre As Integer) Implements ICadDisegno.AggiungiPoligono
+            Voce("Poligono", c) : Disegno.AggiungiPoligono(pg, s, c, isttr, istre)
+        End Sub
+        Public Sub AggiungiTesto(p As G2dPunto, testo As String, angolo As Double, al As G2d.Allineamento, s As String, c As Color) Implements ICadDisegno.AggiungiTesto
+            Voce("Testo", c, testo) : Disegno.AggiungiTesto(p, testo, angolo, al, s, c)
+        End Sub
+        Public Sub AggiungiTesto(p As G2dPunto, testo As String, angolo As Double, al As G2d.Allineamento, s As String, c As Color, istte As Integer) Implements ICadDisegno.AggiungiTesto
+            Voce("Testo", c, testo) : Disegno.AggiungiTesto(p, testo, angolo, al, s, c, istte)
+        End Sub
+        Public Sub AggiungiVettore(p As G2dPunto, v As G2dVettore, b As Boolean, al As G2d.Allineamento, s As String, c As Color) Implements ICadDisegno.AggiungiVettore
+            Voce("Vettore", c) : Disegno.AggiungiVettore(p, v, b, al, s, c)
+        End Sub
+        Public Sub AggiungiCasellaTesto(p As G2dPunto, larghezza As Double, altezza As Double, testo As String, angolo As Double, al As G2d.Allineamento, ad As Cad.MCAdattamento, mr As G2d.MarginiRett, s As String, c As Color, istte As Integer) Implements ICadDisegno.AggiungiCasellaTesto
+            Voce("Casella", c, testo) : Disegno.AggiungiCasellaTesto(p, larghezza, altezza, testo, angolo, al, ad, mr, s, c, istte)
+        End Sub
+        Public Function LunghezzaRealeDaStile(l As Double, d As Cad.DimensioniStile) As Double Implements ICadDisegno.LunghezzaRealeDaStile
+            Return Disegno.LunghezzaRealeDaStile(l, d)
+        End Function
+    End Class
+
+    Private Shared Function Indici(ParamArray x() As Double) As StatIndici
+        Dim si As New StatIndici()
+        si.Calcola(Function(i) x(i), 0, x.Length - 1)
+        Return si
+    End Function
+
+    ''' <summary>J13: le curve della normale del campione e della Student della media, un pallino per
+    ''' valore distinto e i tre valori caratteristici, con i titoli; il disegno si rende in un'immagine.</summary>
+    <Fact>
+    Public Sub J13_ValoriCaratteristici()
+        Dim si As StatIndici = Indici(9, 4, 2, 5, 4, 7, 4, 5)
+        Dim opz As New StatDisegnoCad.OpzioniGrafico()
+        Dim r As New Registro()
+        StatDisegnoCad.DisegnaValoriCaratteristici(si, New StatDistribuzioneStudentT(5, 0.76, 7), New StatDistribuzioneNormale(5, 2), 1.7, 5.0, 8.3, r, opz)
+
+        Assert.Equal({Color.Green, Color.Red}, r.Voci.Where(Function(v) v.Item1 = "Polilinea").Select(Function(v) v.Item2).ToArray())
+        ' Valori distinti 2, 4, 5, 7, 9 e i tre marcatori
+        Assert.Equal(8, r.Conta("Cerchio"))
+        Dim t As List(Of String) = r.Testi()
+        Assert.Contains(opz.TitoloDiagramma, t)
+        Assert.Contains(opz.TitoloAsseX, t)
+        Assert.Contains(opz.TitoloAsseY, t)
+        Assert.Contains(String.Format("Xmed{1}{0:N1}", 5.0, Environment.NewLine), t)
+        Assert.Contains(String.Format("Xk,95{1}{0:N1}", 8.3, Environment.NewLine), t)
+        Using img As Image = Cad.ImmagineBitmap(r.Disegno, 300)
+            Assert.Equal(300, img.Width)
+        End Using
+    End Sub
+
+    ''' <summary>J13: istogramma delle frequenze relative, una barra e un testo per classe; un campione
+    ''' costante da' solo il riquadro con il messaggio.</summary>
+    <Fact>
+    Public Sub J13_FrequenzaRelativaECampioneCostante()
+        Dim opz As New StatDisegnoCad.OpzioniGrafico()
+        opz.CodiceLingua = "it"
+        opz.NumeroClassi = 4
+        Dim r As New Registro()
+        ' Classi su 1..9 (media 5 - 2 scarti), chiuse a destra: 1, 5, 1, 1 valori su 8
+        StatDisegnoCad.DisegnaFrequenzaRelativa(Indici(9, 4, 2, 5, 4, 7, 4, 5), r, opz)
+        Assert.Equal(4, r.Conta("Cerchio"))
+        Assert.Equal(5, r.Conta("Poligono"))
+        Assert.Equal(0, r.Conta("Polilinea"))
+        For Each f As Double In {0.125, 0.625}
+            Assert.Contains(String.Format("{0:N1}", f), r.Testi())
+        Next
+
+        Dim rc As New Registro()
+        StatDisegnoCad.DisegnaFrequenzaRelativa(Indici(3, 3, 3), rc, opz)
+        Assert.Equal(1, rc.Conta("Poligono"))
+        Assert.Equal(1, rc.Conta("Casella"))
+        Assert.Equal(0, rc.Conta("Cerchio"))
+        Dim msg As String = rc.Voci.Single(Function(v) v.Item1 = "Casella").Item3
+        Assert.StartsWith("Analisi non significativa", msg)
+        Assert.EndsWith("il valore " & Environment.NewLine & "3", msg)
+    End Sub
+
     ''' <summary>Un CtrMiniCad adattato con CadVistaOttimizza dipinge le sue entita' dove la vista
     ''' le pone; i retini riempiono, tranne quello di base e il retino 1, vuoto.</summary>
     <Fact>
