@@ -1,13 +1,8 @@
-Imports System.Runtime.Serialization.Formatters.Binary
-Imports System.Drawing
-Imports System.Xml
-Imports System.Windows.Forms
-
 ''' <summary>J12, J32-J34: relazione statistica, cataloghi, modelli di calcolo e loro funzioni di servizio.</summary>
 Public Class ModelsTests
 
     Private Shared Function CopiaBinaria(Of T)(o As T) As T
-        Dim bf As New BinaryFormatter()
+        Dim bf As New Runtime.Serialization.Formatters.Binary.BinaryFormatter()
         Using ms As New MemoryStream()
             bf.Serialize(ms, o)
             ms.Position = 0
@@ -120,8 +115,8 @@ Public Class ModelsTests
 
         Dim d As New CadDisegno()
         Assert.True(m.Disegna(d, New Model.IndicazioniDisegno()))
-        Using img As Image = m.ImmagineModello(New Model.IndicazioniDisegno(), 200)
-            Assert.Equal(New Size(200, 100), img.Size)
+        Using img As Drawing.Image = m.ImmagineModello(New Model.IndicazioniDisegno(), 200)
+            Assert.Equal(New Drawing.Size(200, 100), img.Size)
         End Using
 
         Dim ind As New Model.IndicazioniRelazione() With {.StiParNomeFont = "Verdana", .StiParAltezzaTesto = 11}
@@ -206,17 +201,17 @@ Public Class ModelsTests
     Public Sub ModelloDisegnaERelazioni()
         Dim m As New ModelloProva()
         m.DatiModello.L = 4
-        Using f As New Form() With {.ClientSize = New Size(420, 320)}, mcd As New CtrMiniCad() With {.Dock = DockStyle.Fill}
+        Using f As New Windows.Forms.Form() With {.ClientSize = New Drawing.Size(420, 320)}, mcd As New CtrMiniCad() With {.Dock = Windows.Forms.DockStyle.Fill}
             f.Controls.Add(mcd)
             f.Show()
             AppMod.ModelDisegna(m, mcd, New Model.IndicazioniDisegno(), True)
             Assert.Equal(App.ColoreSfondoCalraraChiaro, mcd.CadColoreSfondo)
             Assert.False(mcd.CadSospendiDisegno)
-            Dim p0 As Point = mcd.CadPuntoFormDaReale(0, 0), p1 As Point = mcd.CadPuntoFormDaReale(4, 0)
+            Dim p0 As Drawing.Point = mcd.CadPuntoFormDaReale(0, 0), p1 As Drawing.Point = mcd.CadPuntoFormDaReale(4, 0)
             Assert.InRange(p0.X, 0, 30)
             Assert.InRange(p1.X, mcd.ClientSize.Width - 30, mcd.ClientSize.Width)
 
-            Using wbc As New WebBrowser()
+            Using wbc As New Windows.Forms.WebBrowser()
                 AppMod.ModelCreaRelazioneWebCtr(m, New Model.IndicazioniRelazione(), wbc)
             End Using
         End Using
@@ -256,16 +251,16 @@ Public Class ModelloProva
         Protected Overrides Sub EseguiControllo(aee As IErrAscoltatoreEsteso)
             If m_l <= 0 Then aee.Errore("Lunghezza non positiva.", Err.LivelloErrore.Errore)
         End Sub
-        Protected Overrides Sub ConvertiDerivataInXml(wrt As XmlWriter, ns_uri As String, c As Campi)
+        Protected Overrides Sub ConvertiDerivataInXml(wrt As Xml.XmlWriter, ns_uri As String, c As Campi)
             wrt.WriteStartElement("Dati", ns_uri)
             wrt.WriteAttributeString("versione", ns_uri, "1.0")
-            wrt.WriteAttributeString("l", ns_uri, XmlConvert.ToString(m_l))
+            wrt.WriteAttributeString("l", ns_uri, Xml.XmlConvert.ToString(m_l))
             c.ConvertiInXml(wrt, ns_uri)
             wrt.WriteEndElement()
         End Sub
-        Protected Overrides Sub ConvertiDerivataDaXml(rdr As XmlReader, ns_uri As String, c As Campi)
+        Protected Overrides Sub ConvertiDerivataDaXml(rdr As Xml.XmlReader, ns_uri As String, c As Campi)
             If rdr.LocalName <> "Dati" Then Throw New ErrXmlConvNomeElementoException("Dati", rdr.LocalName)
-            m_l = XmlConvert.ToDouble(rdr.GetAttribute("l", ns_uri))
+            m_l = Xml.XmlConvert.ToDouble(rdr.GetAttribute("l", ns_uri))
             Dim d As Integer = rdr.Depth
             rdr.ReadStartElement()
             rdr.MoveToContent()
@@ -288,9 +283,9 @@ Public Class ModelloProva
         End Sub
         Protected Overrides Sub EseguiLetturaValori(prm As PrmParametri, aee As IErrAscoltatoreEsteso)
         End Sub
-        Protected Overrides Sub ConvertiDerivataInXml(wrt As XmlWriter, ns_uri As String, c As Campi)
+        Protected Overrides Sub ConvertiDerivataInXml(wrt As Xml.XmlWriter, ns_uri As String, c As Campi)
         End Sub
-        Protected Overrides Sub ConvertiDerivataDaXml(rdr As XmlReader, ns_uri As String, c As Campi)
+        Protected Overrides Sub ConvertiDerivataDaXml(rdr As Xml.XmlReader, ns_uri As String, c As Campi)
         End Sub
         Public Overrides Function Clone() As ModOpzioni
             Return DirectCast(MemberwiseClone(), Opzioni)
@@ -312,9 +307,9 @@ Public Class ModelloProva
                 Return Modello.m_opz
             End Get
         End Property
-        Protected Overrides Sub ConvertiDerivataInXml(wrt As XmlWriter, ns_uri As String, c As Campi)
+        Protected Overrides Sub ConvertiDerivataInXml(wrt As Xml.XmlWriter, ns_uri As String, c As Campi)
         End Sub
-        Protected Overrides Sub ConvertiDerivataDaXml(rdr As XmlReader, ns_uri As String, c As Campi)
+        Protected Overrides Sub ConvertiDerivataDaXml(rdr As Xml.XmlReader, ns_uri As String, c As Campi)
         End Sub
         Public Overrides Function Clone() As ModRisultati
             Return DirectCast(MemberwiseClone(), Risultati)
@@ -358,22 +353,22 @@ Public Class ModelloProva
         Return True
     End Function
     Protected Overrides Sub EseguiDisegno(dis As ICadDisegno, ind As Model.IndicazioniDisegno)
-        dis.AggiungiSegmento(New G2dPunto(0, 0), New G2dPunto(m_dati.L, 0), "", Color.Black)
-        dis.AggiungiSegmento(New G2dPunto(0, 0), New G2dPunto(0, m_dati.L / 2), "", Color.Black)
+        dis.AggiungiSegmento(New G2dPunto(0, 0), New G2dPunto(m_dati.L, 0), "", Drawing.Color.Black)
+        dis.AggiungiSegmento(New G2dPunto(0, 0), New G2dPunto(0, m_dati.L / 2), "", Drawing.Color.Black)
     End Sub
     Protected Overrides Sub EseguiRelazioneCompleta(rel As RelRelazione, ind As Model.IndicazioniRelazione)
         Dim t As New RelETitolo("Trave", 1, rel)
         Dim p As New RelEParagrafo(rel)
-        p.Inserisci(String.Format("Risultato = {0}", XmlConvert.ToString(m_ris.Valore)))
+        p.Inserisci(String.Format("Risultato = {0}", Xml.XmlConvert.ToString(m_ris.Valore)))
     End Sub
-    Protected Overrides Sub ConvertiDerivataInXml(wrt As XmlWriter, ns_uri As String, c As Campi)
+    Protected Overrides Sub ConvertiDerivataInXml(wrt As Xml.XmlWriter, ns_uri As String, c As Campi)
         wrt.WriteStartElement("ModelloProva", ns_uri)
         wrt.WriteAttributeString("versione", ns_uri, "1.0")
         c.ConvertiInXml(wrt, ns_uri)
         m_dati.ConvertiInXml(wrt, ns_uri)
         wrt.WriteEndElement()
     End Sub
-    Protected Overrides Sub ConvertiDerivataDaXml(rdr As XmlReader, ns_uri As String, c As Campi)
+    Protected Overrides Sub ConvertiDerivataDaXml(rdr As Xml.XmlReader, ns_uri As String, c As Campi)
         If rdr.LocalName <> "ModelloProva" Then Throw New ErrXmlConvNomeElementoException("ModelloProva", rdr.LocalName)
         Dim d As Integer = rdr.Depth
         rdr.ReadStartElement()
