@@ -158,7 +158,7 @@ Public Class ModelsTests
         Assert.Equal("trave <a>", m2.Descrizione)
         Assert.Equal(2.5, m2.DatiModello.L)
         Assert.True(du2 = du)
-        Assert.True(AppMod.ModelApriXML(New ModelloProva(), nf, "Prova", "", Nothing) = False)
+        Assert.False(AppMod.ModelApriXML(New ModelloProva(), nf, "Prova", "", Nothing))
 
         AppMod.ModelSalvaXML(m, nf, "Prova", "1.2", Nothing, Nothing)
         Assert.False(AppMod.ModelApriXML(New ModelloProva(), nf, "Prova", "1.2", New CtlPuntazzePali()))
@@ -211,6 +211,7 @@ Public Class ModelsTests
             Assert.InRange(p0.X, 0, 30)
             Assert.InRange(p1.X, mcd.ClientSize.Width - 30, mcd.ClientSize.Width)
 
+            ' Il WebBrowser di Mono non ha un motore: qui la chiamata si esegue soltanto.
             Using wbc As New Windows.Forms.WebBrowser()
                 AppMod.ModelCreaRelazioneWebCtr(m, New Model.IndicazioniRelazione(), wbc)
             End Using
@@ -232,8 +233,6 @@ End Class
 <Serializable()>
 Public Class ModelloProva
     Inherits ModModello
-
-    Private Const NS As String = "urn:prova"
 
     <Serializable()>
     Public Class Dati
@@ -379,7 +378,6 @@ Public Class ModelloProva
         XmlConv.XmlEsciDaElemento(rdr, d)
     End Sub
     Public Overrides Function Clone() As ModModello
-        Dim m As ModelloProva = DirectCast(MemberwiseClone(), ModelloProva)
-        Return m
+        Return DirectCast(MemberwiseClone(), ModelloProva)
     End Function
 End Class
