@@ -163,8 +163,10 @@ Public Class FrmEsempio
     Private Sub InviaEMail()
         Using frm As New FrmInvioEMailBgt()
             frm.EMailSmtpServer = "127.0.0.1"
-            frm.EMailOggetto = "Modello " & IO.Path.GetFileName(m_file)
-            frm.EMailAllegato = m_file
+            If m_file.Length > 0 Then
+                frm.EMailOggetto = "Modello " & IO.Path.GetFileName(m_file)
+                frm.EMailAllegato = m_file
+            End If
             frm.ShowDialog(Me)
         End Using
     End Sub
