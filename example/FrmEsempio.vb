@@ -28,7 +28,7 @@ Public Class FrmEsempio
         m_ctrcoda.Dock = DockStyle.Top
         m_ctrfs2.Dock = DockStyle.Fill
         m_ctrfs2.AutoScroll = True
-        Dim lato As New Panel With {.Dock = DockStyle.Right, .Width = 300}
+        Dim lato As New Panel With {.Dock = DockStyle.Right, .Width = 330}
         lato.Controls.Add(m_ctrfs2)
         lato.Controls.Add(m_ctrcoda)
         Controls.Add(m_cad)
@@ -46,7 +46,27 @@ Public Class FrmEsempio
         m_testo.CmdCoda = m_coda
         m_ctrcoda.CmdCoda = m_coda
 
-        ' Opzioni di disegno: ogni modifica ridisegna il modello.
+        ' Opzioni di disegno per un telaio di qualche metro (lunghezze in m, forze in N); il
+        ' controllo a lato le modifica e ogni modifica ridisegna il modello.
+        m_fdc.DimensioniNodi = 0.1
+        m_fdc.DimensioniAzioniConcentrate = 0.6
+        m_fdc.DimensioniAzioniDistribuite = 0.4
+        m_fdc.DimensioniDiagrammiSollecitazione = 0.6
+        m_fdc.CoefficienteDeformata = 100
+        m_fdc.PassoDeformata = 0.25
+        m_fdc.PassoDiagrammiSollecitazione = 0.25
+        m_fdc.AzioniTrattoSpessore = 0.01
+        m_fdc.SollecitazioniTrattoSpessore = 0.01
+        m_fdc.ReazioniTrattoSpessore = 0.01
+        m_fdc.AzioniTestoAltezza = 0.12
+        m_fdc.SollecitazioniTestoAltezza = 0.12
+        m_fdc.ReazioniTestoAltezza = 0.12
+        m_fdc.OpzioniNodoBase.TrattoSpessore = 0.01
+        m_fdc.OpzioniNodoBase.TestoAltezza = 0.12
+        For Each o As Fs2DisegnoCad.OpzElemento In {m_fdc.OpzioniEleMollaBase, m_fdc.OpzioniEleAstaBase, m_fdc.OpzioniEleTraveBase, m_fdc.OpzioniEleTraveWinklerBase}
+            o.TrattoSpessoreBase = 0.01
+            o.TestoAltezzaBase = 0.12
+        Next
         m_ctrfs2.Fs2Dati = m_fdc
         AddHandler m_ctrfs2.ISDatoCambiato, Sub(s, e) Ridisegna(False)
     End Sub
