@@ -1,6 +1,3 @@
-Imports System.Drawing
-Imports System.Windows.Forms
-
 ''' <summary>J13 e il controllo di disegno: grafici statistici in un disegno, CtrMiniCad che
 ''' dipinge le sue entita', vista, trappola, selezione e sue trasformazioni, immagine di un disegno.</summary>
 Public Class CadTests

@@ -1,7 +1,3 @@
-Imports System.Drawing
-Imports System.Reflection
-Imports System.Windows.Forms
-
 ''' <summary>J35: comandi digitati e del mouse su CtrMiniCad, con AppCodaComandi, CtrTestoComandi e
 ''' CtrCodaComandi collegati come li collega un programma ospite.</summary>
 Public Class CommandsTests

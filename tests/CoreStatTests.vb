@@ -1,5 +1,3 @@
-Imports System.Xml
-
 ''' <summary>
 ''' Jobs J9 (statistics over a range) and J10 (sample summary and classes).
 ''' </summary>

@@ -1,5 +1,3 @@
-Imports System.Xml
-
 ''' <summary>
 ''' Jobs J1-J11 (functions, integration, piecewise-linear law, matrices, eigen-decomposition,
 ''' tensor, limit coordinates, Gaussian numbers, statistics, distributions) and the error paths

@@ -1,6 +1,3 @@
-Imports System.Drawing
-Imports System.Windows.Forms
-
 ''' <summary>J24: un modello piano risolto disegnato in un CtrMiniCad, e le sue opzioni modificate
 ''' in CtrFs2DisegnoCad.</summary>
 Public Class Fs2DrawTests
