@@ -319,11 +319,10 @@ Public Class FormsTests
                 If riga.Length = 0 OrElse riga.StartsWith("--") Then Exit For
                 b64.Append(riga)
             Next
-            Dim tz As Type = Type.GetType("System.IO.Compression.ZipArchive, System.IO.Compression, Version=4.0.0.0, Culture=neutral, PublicKeyToken=b77a5c561934e089")
-            Dim za As Object = Activator.CreateInstance(tz, New MemoryStream(Convert.FromBase64String(b64.ToString())))
+            Dim za As New Compression.ZipArchive(New MemoryStream(Convert.FromBase64String(b64.ToString())))
             Assert.Equal(1, za.Entries.Count)
             Assert.Equal("relazione.txt", za.Entries(0).FullName)
-            Using sr As New StreamReader(CType(za.Entries(0).Open(), Stream))
+            Using sr As New StreamReader(za.Entries(0).Open())
                 Assert.Equal("Verifica trave 30x50: esito positivo", sr.ReadToEnd())
             End Using
         End Using
