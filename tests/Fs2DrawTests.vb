@@ -68,6 +68,7 @@ Public Class Fs2DrawTests
         fdc.SollecitazioniColoreN = Color.DarkViolet
         fdc.SollecitazioniColoreT = Color.DarkCyan
         fdc.SollecitazioniColoreM = Color.Crimson
+        fdc.SollecitazioniColoreDefo = Color.Lime
         Using cad As CtrMiniCad = Disegna(m, fdc)
             Dim st As CadStili = cad.Stili
             ' nodi, elementi, azioni (forze, coppie, carichi distribuiti), deformata, N/T/M, reazioni
@@ -78,8 +79,8 @@ Public Class Fs2DrawTests
             Assert.NotNull(st.StileVettore("Fs2AzioniForze"))
             Assert.NotNull(st.StileRetino("Fs2AzioniDistribuiti"))
             Assert.NotNull(st.StileVettore("Fs2ReazioniForze"))
-            ' i diagrammi sono dipinti
-            For Each c As Color In {Color.DarkViolet, Color.DarkCyan, Color.Crimson}
+            ' i diagrammi e la deformata sono dipinti
+            For Each c As Color In {Color.DarkViolet, Color.DarkCyan, Color.Crimson, Color.Lime}
                 Assert.True(Pixel(cad, c).Count > 50, c.Name)
             Next
         End Using
@@ -92,6 +93,7 @@ Public Class Fs2DrawTests
             Assert.NotNull(cad.Stili.StileTratto("Fs2SollecitazioniDefo"))
             Assert.Empty(Pixel(cad, Color.DarkViolet))
             Assert.Empty(Pixel(cad, Color.Crimson))
+            Assert.True(Pixel(cad, Color.Lime).Count > 50)
         End Using
     End Sub
 
