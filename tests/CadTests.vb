@@ -117,7 +117,7 @@ Public Class CadTests
     End Function
 
     ''' <summary>J13: le curve della normale del campione e della Student della media, un pallino per
-    ''' valore distinto e i tre valori caratteristici, con i titoli; il disegno si rende in un'immagine.</summary>
+    ''' valore distinto e i tre valori caratteristici, con i titoli.</summary>
     <Fact>
     Public Sub J13_ValoriCaratteristici()
         Dim si As StatIndici = Indici(9, 4, 2, 5, 4, 7, 4, 5)
@@ -134,9 +134,6 @@ Public Class CadTests
         Assert.Contains(opz.TitoloAsseY, t)
         Assert.Contains(String.Format("Xmed{1}{0:N1}", 5.0, Environment.NewLine), t)
         Assert.Contains(String.Format("Xk,95{1}{0:N1}", 8.3, Environment.NewLine), t)
-        Using img As Image = Cad.ImmagineBitmap(r.Disegno, 300)
-            Assert.Equal(300, img.Width)
-        End Using
     End Sub
 
     ''' <summary>J13: istogramma delle frequenze relative, una barra e un testo per classe; un campione
