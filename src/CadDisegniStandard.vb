@@ -28,6 +28,7 @@ Namespace Cad.Std
         End Class
         ''' <summary>
         ''' Una curva del grafico: punti (x, y), colore della linea, colore del nome in legenda
+        ''' (numeroDecimali non cambia il disegno: i punti delle curve non hanno etichette)
         ''' </summary>
         Public Class DatiSerie
             Private m_x As Double()
@@ -35,43 +36,36 @@ Namespace Cad.Std
             Private m_c1 As Color
             Private m_c2 As Color
             Private m_nome As String
-            Private m_nd As Integer
             Public Sub New(ByVal x As Double(), ByVal y As Double(), ByVal colore1 As Color, ByVal colore2 As Color, ByVal nome As String, ByVal numeroDecimali As Integer)
                 m_x = x
                 m_y = y
                 m_c1 = colore1
                 m_c2 = colore2
                 m_nome = nome
-                m_nd = numeroDecimali
             End Sub
-            Public ReadOnly Property X As Double()
+            Friend ReadOnly Property X As Double()
                 Get
                     Return m_x
                 End Get
             End Property
-            Public ReadOnly Property Y As Double()
+            Friend ReadOnly Property Y As Double()
                 Get
                     Return m_y
                 End Get
             End Property
-            Public ReadOnly Property Colore1 As Color
+            Friend ReadOnly Property Colore1 As Color
                 Get
                     Return m_c1
                 End Get
             End Property
-            Public ReadOnly Property Colore2 As Color
+            Friend ReadOnly Property Colore2 As Color
                 Get
                     Return m_c2
                 End Get
             End Property
-            Public ReadOnly Property Nome As String
+            Friend ReadOnly Property Nome As String
                 Get
                     Return m_nome
-                End Get
-            End Property
-            Public ReadOnly Property NumeroDecimali As Integer
-                Get
-                    Return m_nd
                 End Get
             End Property
         End Class
