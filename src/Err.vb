@@ -104,10 +104,12 @@ Public Module Err
     End Function
 
     ''' <summary>
-    ''' Valore seguito dal nome della grandezza, se ne ha uno.
+    ''' Valore seguito dal nome della grandezza, se ne ha uno; come in RelTabCella, v (nell'unità
+    ''' di base) è convertito nell'unità di g se la sua conversione è lineare.
     ''' </summary>
     Private Function TestoValore(ByVal v As Double, ByVal g As UMisGrandezza) As String
         If g Is Nothing OrElse String.IsNullOrEmpty(g.Nome) Then Return v.ToString()
+        If g.TipoDimensione = UMis.TipoDimensione.Lineare Then v /= g.Fattore
         Return String.Format("{0} [{1}]", v, g.Nome)
     End Function
 

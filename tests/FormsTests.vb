@@ -116,6 +116,8 @@ Public Class FormsTests
                                    md.MsgAscoltatore.Messaggio("Calcolo avviato", Msg.TipoMessaggio.Informazione)
                                    md.ErrAscoltatore.Errore("Nodo 3 non vincolato", Err.LivelloErrore.Errore)
                                    md.ErrAscoltatoreEsteso.ErroreIndiceInadatto(7, Err.LivelloErrore.Errore)
+                                   ' -2500 N mostrati nell'unità della grandezza: -2.5 [kN]
+                                   md.ErrAscoltatoreEsteso.ErroreNumeroInadatto(-2500, New UMisGrandezza("kN", UMis.Dimensione.Forza, UMis.TipoDimensione.Lineare, 1000), Err.LivelloErrore.Errore)
                                End Sub
         Dim testo As String = Nothing
         ' ChiudiSeNessunErrore (predefinita) con errori: resta aperta finché non si preme Chiudi.
@@ -131,8 +133,9 @@ Public Class FormsTests
         Assert.Equal(System.Windows.Forms.DialogResult.OK, frm.DialogResult)
         Assert.Contains("Calcolo avviato", testo)
         Assert.Contains("Nodo 3 non vincolato", testo)
+        Assert.Contains("Valore " & (-2.5).ToString() & " [kN] non valido.", testo)
         Dim righe As String() = File.ReadAllLines(log)
-        Assert.Equal(3, righe.Length)
+        Assert.Equal(4, righe.Length)
         Assert.EndsWith("| Error->Index: 7", righe(2))
         frm.Dispose()
     End Sub
