@@ -27,15 +27,6 @@ Public Class UMisGrandezza
     End Property
 
     ''' <summary>
-    ''' Dimensione fisica della grandezza.
-    ''' </summary>
-    Public ReadOnly Property Dimensione() As UMis.Dimensione
-        Get
-            Return m_dim
-        End Get
-    End Property
-
-    ''' <summary>
     ''' Tipo di conversione dell'unità.
     ''' </summary>
     Public ReadOnly Property TipoDimensione() As UMis.TipoDimensione
