@@ -171,7 +171,7 @@ Public Module UMis
                 sim = m_forze(i1) & m_lunghezze(i2)
                 f = m_fforze(i1) * m_flunghezze(i2)
         End Select
-        If t = TipoDimensione.Nessuno Then f = 1.0
+        If t = TipoDimensione.Nessuno Then f = 1.0 : sim = String.Empty
         Dim s As String = opz.Testo(v / f)
         If sim.Length = 0 Then Return s
         Return s & " " & sim
