@@ -221,8 +221,7 @@ Public NotInheritable Class MatFunIntClassico
 
     ''' <summary>
     ''' Composite Simpson over n points. The weights add up to the span only for odd n: n = 5 gives
-    ''' 1/3, 4/3, 2/3, 4/3, 1/3, total 4, and 4*h equals the span. For even n the last interior
-    ''' point gets 2/3.
+    ''' 1/3, 4/3, 2/3, 4/3, 1/3, total 4, and 4*h equals the span. An even n is raised by one.
     ''' </summary>
     Private Function IntSimpsonN(ByVal x1 As Double, ByVal xn As Double, ByRef fun As IMatFunzione) As Double
         Dim k As Integer
@@ -234,6 +233,7 @@ Public NotInheritable Class MatFunIntClassico
         Dim k2 As Double
         Dim k3 As Double
         n = EsteseNumUsa(x1, xn)
+        If n Mod 2 = 0 Then n = n + 1
         h = (xn - x1) / (n - 1)
         f = fun.Valore(x1)
         r = 1.0 / 3 * f

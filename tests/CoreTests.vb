@@ -65,6 +65,10 @@ Public Class CoreTests
         Assert.Equal(9.0, New MatFunIntTrapezi().Integra(0, 3, f), 4)
         Assert.Equal(9.0, New MatFunIntClassico(MatFunIntClassico.TipoFormula.Simpson3, 10, 1.0, False).Integra(0, 3, f), 9)
         Assert.Equal(9.0, New MatFunIntSomma(1000, 10.0, 0.0).Integra(0, 3, f), 4)
+        ' SimpsonN with the default EsteseNumero 10 ran on an even point count; Simpson is exact for x^2.
+        Dim sn As New MatFunIntClassico() With {.Formula = MatFunIntClassico.TipoFormula.SimpsonN}
+        Assert.Equal(9.0, sn.Integra(0, 9, New MatFunCostante(1)), 9)
+        Assert.Equal(243.0, sn.Integra(0, 9, f), 9)
     End Sub
 
     ' J3
