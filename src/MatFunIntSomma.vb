@@ -81,14 +81,14 @@ Public NotInheritable Class MatFunIntSomma
 
         inum = m_inum
         ival = (b - a) / inum
-        ' The count is recomputed from the width limit and rounded by Convert.ToInt32 to the
-        ' nearest integer, ties to even. The final width can therefore fall slightly outside the
-        ' limit: span 25 with max 10 gives 2.5, rounded to 2, width 12.5.
+        ' The count is recomputed from the width limit, rounded up for the maximum and down (at
+        ' least 1) for the minimum, so the final width stays within the limit: span 25 with max
+        ' 10 gives 2.5, rounded to 3, width 8.33.
         If Math.Abs(ival) > m_imax Then
-            inum = Convert.ToInt32(Math.Abs((b - a) / m_imax))
+            inum = Convert.ToInt32(Math.Ceiling(Math.Abs((b - a) / m_imax)))
             ival = (b - a) / inum
         ElseIf Math.Abs(ival) < m_imin Then
-            inum = Convert.ToInt32(Math.Abs((b - a) / m_imin))
+            inum = Math.Max(1, Convert.ToInt32(Math.Floor(Math.Abs((b - a) / m_imin))))
             ival = (b - a) / inum
         End If
 

@@ -69,6 +69,10 @@ Public Class CoreTests
         Dim sn As New MatFunIntClassico() With {.Formula = MatFunIntClassico.TipoFormula.SimpsonN}
         Assert.Equal(9.0, sn.Integra(0, 9, New MatFunCostante(1)), 9)
         Assert.Equal(243.0, sn.Integra(0, 9, f), 9)
+        ' The interval count was rounded to nearest: 25 / max 10 must give 3 intervals, 3.5 / min 1
+        ' must give 3 (midpoint rule on n intervals: exact - span * h^2 / 12).
+        Assert.Equal(25.0 ^ 3 / 3 - 25 * (25.0 / 3) ^ 2 / 12, New MatFunIntSomma(1, 10, 1).Integra(0, 25, f), 9)
+        Assert.Equal(3.5 ^ 3 / 3 - 3.5 * (3.5 / 3) ^ 2 / 12, New MatFunIntSomma(10, 10, 1).Integra(0, 3.5, f), 9)
     End Sub
 
     ' J3
