@@ -1341,10 +1341,9 @@ Public NotInheritable Class MatFunLineaSpezzata
     End Function
 
     Private Function ValoreIntervalloDaX(ByVal x As Double, ByVal i As Integer) As Double
-        ' A vertical segment has no single value, so the mean of its two ordinates is
-        ' returned. For (5, 2) and (5, 8) that is 5.
+        ' On a vertical segment the upper point's value applies. For (5, 2) and (5, 8) that is 8.
         If m_p(i + 1).Ele1 = m_p(i).Ele1 Then
-            Return 0.5 * (m_p(i + 1).Ele2 + m_p(i).Ele2)
+            Return m_p(i + 1).Ele2
         Else
             ' Linear interpolation. For (0, 1) and (4, 9) at x = 1 the value is 1 + 1 * 8 / 4
             ' = 3.

@@ -20,9 +20,10 @@ Public Module Sda
         If i < iMin OrElse i > iMax Then i = iMin + (iMax - iMin) \ 2
         Do While iMin <= iMax
             Dim c As Integer = cmp.Compare(v(i), x)
-            If c = 0 Then
+            ' Among equal elements the last one is returned.
+            If c = 0 AndAlso (i = iMax OrElse cmp.Compare(v(i + 1), x) <> 0) Then
                 Return i
-            ElseIf c < 0 Then
+            ElseIf c <= 0 Then
                 iMin = i + 1
             Else
                 iMax = i - 1

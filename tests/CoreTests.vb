@@ -95,6 +95,22 @@ Public Class CoreTests
         letta.ConvertiDaXml(ApriXml(ScriviXml(l)), NS)
         Assert.True(letta = l)
         Assert.Equal(40.0, letta.Valore(15.0), 12)
+
+        ' At a repeated abscissa the upper point's value applies, whatever the list length.
+        Dim v As New MatFunLineaSpezzata()
+        v.PuntoAggiungi(0, 0) : v.PuntoAggiungi(5, 10) : v.PuntoAggiungi(5, 20) : v.PuntoAggiungi(10, 20)
+        Assert.Equal(20.0, v.Valore(5.0))
+        v.PuntoAggiungi(12, 20) : v.PuntoAggiungi(14, 20)
+        Assert.Equal(20.0, v.Valore(5.0))
+        Dim w As New MatFunLineaSpezzata()
+        w.PuntoAggiungi(5, 2) : w.PuntoAggiungi(5, 8) : w.PuntoAggiungi(10, 8) : w.PuntoAggiungi(15, 0)
+        Assert.Equal(8.0, w.Valore(5.0))
+        w.PuntoInserisci(0, 0, 0)
+        Assert.Equal(8.0, w.Valore(5.0))
+        ' Three points share the last abscissa: the search hit the first of them, a vertical segment took the mean.
+        Dim t As New MatFunLineaSpezzata()
+        t.PuntoAggiungi(0, 0) : t.PuntoAggiungi(1, 0) : t.PuntoAggiungi(2, 0) : t.PuntoAggiungi(5, 1) : t.PuntoAggiungi(5, 2) : t.PuntoAggiungi(5, 3)
+        Assert.Equal(3.0, t.Valore(5.0))
     End Sub
 
     ' J4
