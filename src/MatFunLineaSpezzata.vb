@@ -787,12 +787,12 @@ Public NotInheritable Class MatFunLineaSpezzata
     ''' <remarks></remarks>
     Public Overloads Function CalcolaX(ByVal y As Double) As Double
         ' The search always runs forward from the first point. On a line that is not monotonic
-        ' in y, the crossing with the smallest index is returned. Unlike the overloads that
-        ' take ip0, this one never extrapolates past the ends: any y outside the line gives
-        ' NaN.
+        ' in y, the crossing with the smallest index is returned. A y outside the line is sought
+        ' past a Parallelo end as the overloads that take ip0 do, the lower end first.
         Dim js As Integer = TrovaIntervalloDaY(y)
         If js < 0 Then
-            Return Double.NaN
+            Dim x As Double = CalcolaX(y, m_p.Count - 1, False)
+            Return If(Double.IsNaN(x), CalcolaX(y, 0, True), x)
         Else
             ' A single point was only matched if y equals its ordinate exactly.
             If m_p.Count = 1 Then

@@ -111,6 +111,14 @@ Public Class CoreTests
         Dim t As New MatFunLineaSpezzata()
         t.PuntoAggiungi(0, 0) : t.PuntoAggiungi(1, 0) : t.PuntoAggiungi(2, 0) : t.PuntoAggiungi(5, 1) : t.PuntoAggiungi(5, 2) : t.PuntoAggiungi(5, 3)
         Assert.Equal(3.0, t.Valore(5.0))
+
+        ' CalcolaX(y) gave NaN past Parallelo ends instead of prolonging them.
+        Dim par As New MatFunLineaSpezzata()
+        par.PuntoAggiungi(0, 0) : par.PuntoAggiungi(10, 10)
+        par.OpzEstremoInferiore = MatFunLineaSpezzata.OpzioniEstremo.Parallelo
+        par.OpzEstremoSuperiore = MatFunLineaSpezzata.OpzioniEstremo.Parallelo
+        Assert.Equal(15.0, par.CalcolaX(15.0), 12)
+        Assert.Equal(-5.0, par.CalcolaX(-5.0), 12)
     End Sub
 
     ' J4
