@@ -305,11 +305,11 @@ Public Module MatMatrici
   ''' <summary>
   ''' Householder reduction of a symmetric matrix to tridiagonal form, reading only the lower
   ''' triangle. On return d holds the diagonal, e(1..n-1) the subdiagonal with e(0) = 0, and a the
-  ''' orthogonal transform. For n = 1, d and e are left untouched.
+  ''' orthogonal transform.
   ''' </summary>
   Public Sub QlTridiag(a As MatMatrice, d() As Double, e() As Double)
     Dim n As Integer = a.NumRig
-    If n <= 1 Then
+    If n <= 0 Then
       Exit Sub
     End If
     Dim l As Integer, k As Integer

@@ -164,6 +164,13 @@ Public Class CoreTests
         Dim i3 As Integer = If(Math.Abs(ql.Autovalore(0) - 3) < 0.000001, 0, 1)
         Assert.Equal(Math.Abs(ql.Autovettore(i3, 0)), Math.Abs(ql.Autovettore(i3, 1)), 12)
         Assert.Equal(1 / Math.Sqrt(2), Math.Abs(ql.Autovettore(i3, 0)), 12)
+        ' 1x1: QlTridiag exited before setting d(0) and a(0,0)
+        Dim a1 As New MatMatrice(1, 1)
+        a1(0, 0) = 5
+        Dim ql1 As New MatFattQL(a1)
+        ql1.Fattorizza(True)
+        Assert.Equal(5.0, ql1.Autovalore(0))
+        Assert.Equal(1.0, ql1.Autovettore(0, 0))
     End Sub
 
     ' J6
