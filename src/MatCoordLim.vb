@@ -30,12 +30,8 @@ Imports System.Xml
     Private Shared Function SommaPosizioni(ByVal ca As Double, ByVal pa As TipoPosizione, ByVal cb As Double, ByVal pb As TipoPosizione) As TipoPosizione
       Dim pai  As  integer = CInt(pa)
       Dim pbi  As  integer = CInt(pb)
-      Dim sca  As   integer = Math.Sign(ca)
-      Dim scb  As   integer = Math.Sign(cb)
-      ' Each position is weighted by the sign of its coordinate. For example, 3 LimiteSup plus -2
-      ' LimiteInf gives 1·1 + (-1)·(-1) = 2, which is LimiteSup. A zero coordinate has sign 0, so
-      ' its position is ignored. A NaN coordinate makes Math.Sign throw ArithmeticException.
-      Dim ris As Integer = sca * pai + scb * pbi
+      ' Example: 3 LimiteSup plus -2 LimiteSup gives 1 + 1 = 2, which is LimiteSup.
+      Dim ris As Integer = pai + pbi
       If(ris <= -1) then
         SommaPosizioni = TipoPosizione.LimiteInf
       elseIf(ris >= 1) then
@@ -49,10 +45,8 @@ Imports System.Xml
     Private Shared Function SottraiPosizioni(ByVal ca As Double, ByVal pa As TipoPosizione, ByVal cb As Double, ByVal pb As TipoPosizione) As TipoPosizione
       Dim pai  As  integer = CInt(pa)
       Dim pbi  As  integer = CInt(pb)
-      Dim sca  As   integer = Math.Sign(ca)
-      Dim scb  As   integer = Math.Sign(cb)
       ' Example: 5 LimiteSup minus 2 LimiteSup gives 1 - 1 = 0, which is ValoreEsatto.
-      Dim ris As Integer = sca * pai - scb * pbi
+      Dim ris As Integer = pai - pbi
       If(ris <= -1) then
         SottraiPosizioni = TipoPosizione.LimiteInf
       elseIf(ris >= 1) then

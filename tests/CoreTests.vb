@@ -211,6 +211,14 @@ Public Class CoreTests
         Dim x As New MatCoordLim()
         x.ConvertiDaXml(ApriXml(ScriviXml(a)), NS)
         Assert.Equal(a, x)
+
+        ' Positions add as pa + pb and subtract as pa - pb, not weighted by the coordinate's sign
+        Dim lInf As MatCoordLim.TipoPosizione = MatCoordLim.TipoPosizione.LimiteInf
+        Dim lSup As MatCoordLim.TipoPosizione = MatCoordLim.TipoPosizione.LimiteSup
+        Assert.Equal(New MatCoordLim(1.0, lInf), New MatCoordLim(-2.0, lInf) + New MatCoordLim(3.0))
+        Assert.Equal(New MatCoordLim(5.0, lSup), New MatCoordLim(0.0, lSup) + New MatCoordLim(5.0))
+        Assert.Equal(New MatCoordLim(1.0, lSup), New MatCoordLim(3.0, lSup) + New MatCoordLim(-2.0, lSup))
+        Assert.Equal(New MatCoordLim(8.0, lSup), New MatCoordLim(5.0) - New MatCoordLim(-3.0, lInf))
     End Sub
 
     ' J8
