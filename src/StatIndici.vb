@@ -22,7 +22,7 @@ Public NotInheritable Class StatIndici
     ''' Costruttore di copia
     ''' </summary>
     Public Sub New(ByVal o As StatIndici)
-        m_aov = New Double() {}
+        m_aov = CType(o.m_aov.Clone(), Double())
         m_pos = New StatIndiciPosizione(o.m_pos)
         m_var = New StatIndiciVariabilita(o.m_var)
         m_for = New StatIndiciForma(o.m_for)

@@ -50,6 +50,11 @@ Public Class CoreStatTests
         Dim sb As New StatIndici()
         sb.ConvertiDaBin(New BinaryReader(ms))
         Assert.True(sb.Equals(si))
+
+        ' The copy constructor dropped the sample
+        Dim sc As New StatIndici(si)
+        Assert.Equal(8, sc.Numerosita)
+        Assert.True(sc.Equals(si))
     End Sub
 
 End Class
