@@ -241,9 +241,9 @@ Public Module StatDisegnoCad
             pal = New List(Of CadDisegniStandard.DatiPallino)(si.CampioneOrdinato.Count + 2)
             For i = 0 To si.CampioneOrdinato.Count - 1
                 ' Grouping relies on CampioneOrdinato being sorted. A new dot starts for the
-                ' first value or when the value differs from the last dot's X. Otherwise the
+                ' first value or when the scaled value differs from the last dot's X. Otherwise the
                 ' value's share is added to that dot.
-                If pal.Count <= 0 OrElse si.CampioneOrdinato(i) <> pal(pal.Count - 1).X Then
+                If pal.Count <= 0 OrElse si.CampioneOrdinato(i) * opz.CoefValoriX <> pal(pal.Count - 1).X Then
                     pal.Add(New CadDisegniStandard.DatiPallino)
                     pal(pal.Count - 1).LineaX = False
                     pal(pal.Count - 1).LineaY = False
@@ -262,7 +262,7 @@ Public Module StatDisegnoCad
             Dim fest = pal.Count / (si.IndiciPosizione.Massimo - si.IndiciPosizione.Minimo)
             For i = 0 To pal.Count - 1
                 pal(i).Y = pal(i).Y * fest
-                pal(pal.Count - 1).LarghezzaAreaSottesaY = fest * opz.CoefValoriX
+                pal(i).LarghezzaAreaSottesaY = opz.CoefValoriX / fest
             Next
         End If
         'xk,05

@@ -128,12 +128,25 @@ Public Class CadTests
         Assert.Equal({Color.Green, Color.Red}, r.Voci.Where(Function(v) v.Item1 = "Polilinea").Select(Function(v) v.Item2).ToArray())
         ' Valori distinti 2, 4, 5, 7, 9 e i tre marcatori
         Assert.Equal(8, r.Conta("Cerchio"))
+        ' Riquadro e una barra per pallino (ne aveva una sola, sotto l'ultimo)
+        Assert.Equal(6, r.Conta("Poligono"))
         Dim t As List(Of String) = r.Testi()
         Assert.Contains(opz.TitoloDiagramma, t)
         Assert.Contains(opz.TitoloAsseX, t)
         Assert.Contains(opz.TitoloAsseY, t)
         Assert.Contains(String.Format("Xmed{1}{0:N1}", 5.0, Environment.NewLine), t)
         Assert.Contains(String.Format("Xk,95{1}{0:N1}", 8.3, Environment.NewLine), t)
+
+        ' La scala di X non cambia l'istogramma: 3 pallini (2, 3, 6), picco 2/4 * 3/4 / 10, barre
+        ' larghe 10 / (3/4), e gli assi vanno da 20 - 6.67 a 60 + 6.67
+        opz.CoefValoriX = 10 : opz.NumeroDecimaliY = 4
+        Dim rs As New Registro()
+        StatDisegnoCad.DisegnaValoriCaratteristici(Indici(2, 2, 3, 6), Nothing, Nothing, Nothing, Nothing, Nothing, rs, opz)
+        Assert.Equal(3, rs.Conta("Cerchio"))
+        Assert.Equal(4, rs.Conta("Poligono"))
+        For Each s As String In {String.Format("{0:N4}", 0.0375), String.Format("{0:N1}", 13.3), String.Format("{0:N1}", 66.7)}
+            Assert.Contains(s, rs.Testi())
+        Next
     End Sub
 
     ''' <summary>J13: istogramma delle frequenze relative, una barra e un testo per classe; un campione
