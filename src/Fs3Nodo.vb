@@ -678,10 +678,7 @@ Public NotInheritable Class Fs3Nodo
       Case 3
         Return RisultanteCoppieX()
       Case 4
-        ' Index 4 alone returns the Y couple with its sign flipped, while X and Z couples pass
-        ' through unchanged. The property comments give RotazioneY as positive clockwise and the X
-        ' and Z rotations as counterclockwise.
-        Return -RisultanteCoppieY()
+        Return RisultanteCoppieY()
       Case 5
         Return RisultanteCoppieZ()
       Case Else

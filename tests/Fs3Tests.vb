@@ -54,6 +54,34 @@ Public Class Fs3Tests
         Next
         ' Equilibrio: reazioni + forza della molla (9600 * 0.00625 = 60) = carico.
         Vicino(0, rx, 0.00001) : Vicino(0, ry, 0.00001) : Vicino(300, rz + 60, 0.00001)
+
+        ' Barra di torsione L = 2, G Jp = 100, coppia 10 sull'asse: rotazione 0.2 e reazione -10
+        ' lungo X, Y e Z (la coppia Y era passata col segno cambiato).
+        For d As Integer = 0 To 2
+            Dim mt As New Fs3Modello()
+            Dim a As Fs3Nodo = mt.AggiungiNodo(0, 0, 0)
+            Dim b As Fs3Nodo = mt.AggiungiNodo(If(d = 0, 2, 0), If(d = 1, 2, 0), If(d = 2, 2, 0))
+            a.VincolatoTx = True : a.VincolatoTy = True : a.VincolatoTz = True : BloccaRotazioni(a)
+            b.VincolatoTx = True : b.VincolatoTy = True : b.VincolatoTz = True
+            b.VincolatoRx = d <> 0 : b.VincolatoRy = d <> 1 : b.VincolatoRz = d <> 2
+            mt.AggiungiEleAsta(100000, 100, 1, 1, "barra", a, b)
+            b.AggiungiForze(0, 0, 0, If(d = 0, 10, 0), If(d = 1, 10, 0), If(d = 2, 10, 0))
+            sol.Calcola(mt)
+            Vicino(0.2, {b.RotazioneX, b.RotazioneY, b.RotazioneZ}(d))
+            Vicino(-10, {a.ReazioneCx, a.ReazioneCy, a.ReazioneCz}(d), 0.00001)
+        Next
+        ' Barra lungo (1, 2, 2), G Jp / L = 50, molla rotazionale 50 in punta, coppia 50 sull'asse:
+        ' la rotazione e' 0.5 lungo l'asse.
+        Dim mo As New Fs3Modello()
+        Dim o As Fs3Nodo = mo.AggiungiNodo(0, 0, 0)
+        Dim c As Fs3Nodo = mo.AggiungiNodo(1, 2, 2)
+        o.VincolatoTx = True : o.VincolatoTy = True : o.VincolatoTz = True : BloccaRotazioni(o)
+        c.VincolatoTx = True : c.VincolatoTy = True : c.VincolatoTz = True
+        mo.AggiungiEleAsta(100000, 150, 1, 1, "barra", o, c)
+        mo.AggiungiEleMolla(0, 0, 0, 50, 50, 50, "molla", c)
+        c.AggiungiForze(0, 0, 0, 50 / 3, 100 / 3, 100 / 3)
+        sol.Calcola(mo)
+        Vicino(0.5 / 3, c.RotazioneX) : Vicino(1 / 3, c.RotazioneY) : Vicino(1 / 3, c.RotazioneZ)
     End Sub
 
     <Fact>
