@@ -259,7 +259,7 @@ Public Class Fs3EleMollaBase
         Call MyBase.Controlla(aee)
 
         ' Controlla le rigidezze
-        If Me.m_ktx = 0 AndAlso Me.m_kty = 0 AndAlso Me.m_krz = 0 Then aee.Errore(String.Format("Elemento Id ""{0}"", Nome ""{1}"", Tipo ""Molla"": rigidezze tutte nulle.", Me.Id, Me.Nome), Err.LivelloErrore.Errore)
+        If Me.m_ktx = 0 AndAlso Me.m_kty = 0 AndAlso Me.m_ktz = 0 AndAlso Me.m_krx = 0 AndAlso Me.m_kry = 0 AndAlso Me.m_krz = 0 Then aee.Errore(String.Format("Elemento Id ""{0}"", Nome ""{1}"", Tipo ""Molla"": rigidezze tutte nulle.", Me.Id, Me.Nome), Err.LivelloErrore.Errore)
         ' NaN, infinite and negative values are each reported as an error.
         If Double.IsNaN(Me.m_ktx) OrElse Double.IsInfinity(Me.m_ktx) OrElse Me.m_ktx < 0 Then aee.Errore(String.Format("Elemento Id ""{0}"", Nome ""{1}"", Tipo ""Molla"": rigidezza traslazione X negativa.", Me.Id, Me.Nome), Err.LivelloErrore.Errore)
         If Double.IsNaN(Me.m_kty) OrElse Double.IsInfinity(Me.m_kty) OrElse Me.m_kty < 0 Then aee.Errore(String.Format("Elemento Id ""{0}"", Nome ""{1}"", Tipo ""Molla"": rigidezza traslazione Y negativa.", Me.Id, Me.Nome), Err.LivelloErrore.Errore)

@@ -55,6 +55,11 @@ Public Class Fs3Tests
         ' Equilibrio: reazioni + forza della molla (9600 * 0.00625 = 60) = carico.
         Vicino(0, rx, 0.00001) : Vicino(0, ry, 0.00001) : Vicino(300, rz + 60, 0.00001)
 
+        ' Una molla con la sola rigidezza Z, RX o RY non ha "rigidezze tutte nulle".
+        Assert.Equal(0, New Fs3EleMolla(0, 0, 1000, 0, 0, 0, "kz", v).Controlla())
+        Assert.Equal(0, New Fs3EleMolla(0, 0, 0, 1000, 0, 0, "krx", v).Controlla())
+        Assert.Equal(0, New Fs3EleMolla(0, 0, 0, 0, 1000, 0, "kry", v).Controlla())
+
         ' Barra di torsione L = 2, G Jp = 100, coppia 10 sull'asse: rotazione 0.2 e reazione -10
         ' lungo X, Y e Z (la coppia Y era passata col segno cambiato).
         For d As Integer = 0 To 2
