@@ -44,8 +44,7 @@ Public NotInheritable Class Fs3EleMollaNonLin
   'Controlla i dati
   Dim ktx2, kty2, ktz2, krx2, kry2, krz2 As Double
   ' A stiffness of zero or less is replaced by the second value returned by the curve's
-  ' CalcolaDySuDxMinMax. This happens only for TX, TY and RZ; TZ, RX and RY keep the value passed
-  ' in.
+  ' CalcolaDySuDxMinMax.
   If m_ktx <= 0 AndAlso m_ltx IsNot Nothing Then
    m_ltx.CalcolaDySuDxMinMax(kty2, ktx2)
    m_ktx = ktx2
@@ -53,6 +52,18 @@ Public NotInheritable Class Fs3EleMollaNonLin
   If m_kty <= 0 AndAlso m_lty IsNot Nothing Then
    m_lty.CalcolaDySuDxMinMax(ktx2, kty2)
    m_kty = kty2
+  End If
+  If m_ktz <= 0 AndAlso m_ltz IsNot Nothing Then
+   m_ltz.CalcolaDySuDxMinMax(ktx2, ktz2)
+   m_ktz = ktz2
+  End If
+  If m_krx <= 0 AndAlso m_lrx IsNot Nothing Then
+   m_lrx.CalcolaDySuDxMinMax(kry2, krx2)
+   m_krx = krx2
+  End If
+  If m_kry <= 0 AndAlso m_lry IsNot Nothing Then
+   m_lry.CalcolaDySuDxMinMax(krx2, kry2)
+   m_kry = kry2
   End If
   If m_krz <= 0 AndAlso m_lrz IsNot Nothing Then
    m_lrz.CalcolaDySuDxMinMax(krx2, krz2)

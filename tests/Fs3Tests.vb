@@ -104,6 +104,15 @@ Public Class Fs3Tests
         m.AggiungiEleMollaNonLin(Nothing, 0, Nothing, 0, Bilineare(0.01, 50, 10, 50), 5000,
                                  Nothing, 0, Nothing, 0, Nothing, 0, "molla", b)
         b.AggiungiForze(0, 0, 200, 0, 0, 0)
+        ' Stessa curva (pendenza 50000) su TX, TZ, RX e RZ con k = 0: la rigidezza viene dalla
+        ' curva in tutte le direzioni (prima solo TX, TY e RZ).
+        Dim c As Fs3Nodo = m.AggiungiNodo(5, 0, 0)
+        c.VincolatoTy = True : c.VincolatoRy = True
+        Dim mc As Fs3EleMollaNonLin = m.AggiungiEleMollaNonLin(Bilineare(0.01, 500, 1, 50000), 0, Nothing, 0,
+            Bilineare(0.01, 500, 1, 50000), 0, Bilineare(0.01, 500, 1, 50000), 0, Nothing, 0, Bilineare(0.01, 500, 1, 50000), 0, "curve", c)
+        c.AggiungiForze(300, 0, 300, 0, 0, 0)
+        Vicino(50000, mc.RigidezzaKtZ) : Vicino(50000, mc.RigidezzaKrX)
+        Assert.Equal(0, mc.Controlla())
 
         Dim sol As New Fs3Solutore()
         sol.NonLineareAvvia(m)
@@ -117,6 +126,7 @@ Public Class Fs3Tests
         Assert.True(err <= 0.000000001, "nessuna convergenza: errore " & err)
         Vicino(0.12, b.SpostamentoZ, 0.00001)
         Vicino(-150, a.ReazioneFz, 0.001)
+        Vicino(0.006, c.SpostamentoX, 0.00001) : Vicino(0.006, c.SpostamentoZ, 0.00001)
     End Sub
 
     <Fact>
