@@ -497,8 +497,7 @@ Public Class Fs3EleAstaNonLin
     Do While rdr.Depth > de
       If rdr.NodeType = XmlNodeType.Element Then
         MyBase.ConvertiDaXml(rdr, ns_uri)
-        ' Curve and position are read into the existing m_len and m_pen, so these must not be
-        ' Nothing when their flag is False. A True flag leaves the current object as it is.
+        ' A True flag leaves the current object as it is.
         If Not lennull Then
           Do While rdr.NodeType <> XmlNodeType.Element
             rdr.Read()
@@ -506,14 +505,14 @@ Public Class Fs3EleAstaNonLin
             ' the method returns there.
             If rdr.Depth <= de Then : Exit Sub : End If
           Loop
-          m_len.ConvertiDaXml(rdr, ns_uri)
+          m_len = New MatFunLineaSpezzata() : m_len.ConvertiDaXml(rdr, ns_uri)
         End If
         If Not pennull Then
           Do While rdr.NodeType <> XmlNodeType.Element
             rdr.Read()
             If rdr.Depth <= de Then : Exit Sub : End If
           Loop
-          m_pen.ConvertiDaXml(rdr, ns_uri)
+          m_pen = New MatFunLineaSpezzata.Posizione() : m_pen.ConvertiDaXml(rdr, ns_uri)
         End If
         XmlConv.XmlEsciDaElemento(rdr, de)
         ' Only the first child element starts the read, so the base element must come first.

@@ -1235,84 +1235,84 @@ Public NotInheritable Class Fs3EleMollaNonLin
      rdr.Read()
      If rdr.Depth <= depth Then Exit Sub
     Loop
-    m_ltx.ConvertiDaXml(rdr, ns_uri)
+    m_ltx = New MatFunLineaSpezzata() : m_ltx.ConvertiDaXml(rdr, ns_uri)
    End If
    If Not ltynull Then
     Do While rdr.NodeType <> XmlNodeType.Element
      rdr.Read()
      If rdr.Depth <= depth Then Exit Sub
     Loop
-    m_lty.ConvertiDaXml(rdr, ns_uri)
+    m_lty = New MatFunLineaSpezzata() : m_lty.ConvertiDaXml(rdr, ns_uri)
    End If
    If Not ltznull Then
     Do While rdr.NodeType <> XmlNodeType.Element
      rdr.Read()
      If rdr.Depth <= depth Then Exit Sub
     Loop
-    m_ltz.ConvertiDaXml(rdr, ns_uri)
+    m_ltz = New MatFunLineaSpezzata() : m_ltz.ConvertiDaXml(rdr, ns_uri)
    End If
    If Not lrxnull Then
     Do While rdr.NodeType <> XmlNodeType.Element
      rdr.Read()
      If rdr.Depth <= depth Then Exit Sub
     Loop
-    m_lrx.ConvertiDaXml(rdr, ns_uri)
+    m_lrx = New MatFunLineaSpezzata() : m_lrx.ConvertiDaXml(rdr, ns_uri)
    End If
    If Not lrynull Then
     Do While rdr.NodeType <> XmlNodeType.Element
      rdr.Read()
      If rdr.Depth <= depth Then Exit Sub
     Loop
-    m_lry.ConvertiDaXml(rdr, ns_uri)
+    m_lry = New MatFunLineaSpezzata() : m_lry.ConvertiDaXml(rdr, ns_uri)
    End If
    If Not lrznull Then
     Do While rdr.NodeType <> XmlNodeType.Element
      rdr.Read()
      If rdr.Depth <= depth Then Exit Sub
     Loop
-    m_lrz.ConvertiDaXml(rdr, ns_uri)
+    m_lrz = New MatFunLineaSpezzata() : m_lrz.ConvertiDaXml(rdr, ns_uri)
    End If
    If Not ptxnull Then
     Do While rdr.NodeType <> XmlNodeType.Element
      rdr.Read()
      If rdr.Depth <= depth Then Exit Sub
     Loop
-    m_ptx.ConvertiDaXml(rdr, ns_uri)
+    m_ptx = New MatFunLineaSpezzata.Posizione() : m_ptx.ConvertiDaXml(rdr, ns_uri)
    End If
    If Not ptynull Then
     Do While rdr.NodeType <> XmlNodeType.Element
      rdr.Read()
      If rdr.Depth <= depth Then Exit Sub
     Loop
-    m_pty.ConvertiDaXml(rdr, ns_uri)
+    m_pty = New MatFunLineaSpezzata.Posizione() : m_pty.ConvertiDaXml(rdr, ns_uri)
    End If
    If Not ptznull Then
     Do While rdr.NodeType <> XmlNodeType.Element
      rdr.Read()
      If rdr.Depth <= depth Then Exit Sub
     Loop
-    m_ptz.ConvertiDaXml(rdr, ns_uri)
+    m_ptz = New MatFunLineaSpezzata.Posizione() : m_ptz.ConvertiDaXml(rdr, ns_uri)
    End If
    If Not prxnull Then
     Do While rdr.NodeType <> XmlNodeType.Element
      rdr.Read()
      If rdr.Depth <= depth Then Exit Sub
     Loop
-    m_prx.ConvertiDaXml(rdr, ns_uri)
+    m_prx = New MatFunLineaSpezzata.Posizione() : m_prx.ConvertiDaXml(rdr, ns_uri)
    End If
    If Not prynull Then
     Do While rdr.NodeType <> XmlNodeType.Element
      rdr.Read()
      If rdr.Depth <= depth Then Exit Sub
     Loop
-    m_pry.ConvertiDaXml(rdr, ns_uri)
+    m_pry = New MatFunLineaSpezzata.Posizione() : m_pry.ConvertiDaXml(rdr, ns_uri)
    End If
    If Not prznull Then
     Do While rdr.NodeType <> XmlNodeType.Element
      rdr.Read()
      If rdr.Depth <= depth Then Exit Sub
     Loop
-    m_prz.ConvertiDaXml(rdr, ns_uri)
+    m_prz = New MatFunLineaSpezzata.Posizione() : m_prz.ConvertiDaXml(rdr, ns_uri)
    End If
 
    'Legge fino alla fine dell'elemento

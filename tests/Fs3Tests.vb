@@ -19,6 +19,20 @@ Public Class Fs3Tests
         Return f
     End Function
 
+    ''' <summary>Scrive l'elemento in XML e lo rilegge in una nuova istanza.</summary>
+    Private Shared Function RiletturaXml(Of T As {Fs3Elemento, New})(e As T) As T
+        Dim sb As New System.Text.StringBuilder
+        Using w As XmlWriter = XmlWriter.Create(sb)
+            e.ConvertiInXml(w, "urn:midevan:fs3")
+        End Using
+        Dim letto As New T()
+        Using r As XmlReader = XmlReader.Create(New StringReader(sb.ToString()))
+            r.MoveToContent()
+            letto.ConvertiDaXml(r, "urn:midevan:fs3")
+        End Using
+        Return letto
+    End Function
+
     <Fact>
     Public Sub J25_TreppiedeConMollaLineare()
         ' Vertice (0, 0, 4) su tre aste lunghe 5 con piedi a raggio 3; EA = 1E5.
@@ -100,7 +114,7 @@ Public Class Fs3Tests
         BloccaRotazioni(a)
         b.VincolatoTx = True : b.VincolatoTy = True
         BloccaRotazioni(b)
-        m.AggiungiEleAstaNonLin(Bilineare(0.01, 100, 1, 1090), 10000, 0, 1, 0, "asta", a, b)
+        Dim asta As Fs3EleAstaNonLin = m.AggiungiEleAstaNonLin(Bilineare(0.01, 100, 1, 1090), 10000, 0, 1, 0, "asta", a, b)
         m.AggiungiEleMollaNonLin(Nothing, 0, Nothing, 0, Bilineare(0.01, 50, 10, 50), 5000,
                                  Nothing, 0, Nothing, 0, Nothing, 0, "molla", b)
         b.AggiungiForze(0, 0, 200, 0, 0, 0)
@@ -127,6 +141,14 @@ Public Class Fs3Tests
         Vicino(0.12, b.SpostamentoZ, 0.00001)
         Vicino(-150, a.ReazioneFz, 0.001)
         Vicino(0.006, c.SpostamentoX, 0.00001) : Vicino(0.006, c.SpostamentoZ, 0.00001)
+
+        ' Rilettura XML in una nuova istanza (prima NullReferenceException: curva e posizione
+        ' non venivano create).
+        Dim al As Fs3EleAstaNonLin = RiletturaXml(asta)
+        Assert.Equal(asta.LeggeEpsNor, al.LeggeEpsNor)
+        Dim ml As Fs3EleMollaNonLin = RiletturaXml(mc)
+        Assert.Equal(mc.LeggeKrZ, ml.LeggeKrZ)
+        Assert.Equal(mc.LeggeKtZ, ml.LeggeKtZ) : Vicino(50000, ml.RigidezzaKrX)
     End Sub
 
     <Fact>
