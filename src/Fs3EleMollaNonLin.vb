@@ -44,8 +44,7 @@ Public NotInheritable Class Fs3EleMollaNonLin
   'Controlla i dati
   Dim ktx2, kty2, ktz2, krx2, kry2, krz2 As Double
   ' A stiffness of zero or less is replaced by the second value returned by the curve's
-  ' CalcolaDySuDxMinMax. This happens only for TX, TY and RZ; TZ, RX and RY keep the value passed
-  ' in.
+  ' CalcolaDySuDxMinMax.
   If m_ktx <= 0 AndAlso m_ltx IsNot Nothing Then
    m_ltx.CalcolaDySuDxMinMax(kty2, ktx2)
    m_ktx = ktx2
@@ -53,6 +52,18 @@ Public NotInheritable Class Fs3EleMollaNonLin
   If m_kty <= 0 AndAlso m_lty IsNot Nothing Then
    m_lty.CalcolaDySuDxMinMax(ktx2, kty2)
    m_kty = kty2
+  End If
+  If m_ktz <= 0 AndAlso m_ltz IsNot Nothing Then
+   m_ltz.CalcolaDySuDxMinMax(ktx2, ktz2)
+   m_ktz = ktz2
+  End If
+  If m_krx <= 0 AndAlso m_lrx IsNot Nothing Then
+   m_lrx.CalcolaDySuDxMinMax(kry2, krx2)
+   m_krx = krx2
+  End If
+  If m_kry <= 0 AndAlso m_lry IsNot Nothing Then
+   m_lry.CalcolaDySuDxMinMax(krx2, kry2)
+   m_kry = kry2
   End If
   If m_krz <= 0 AndAlso m_lrz IsNot Nothing Then
    m_lrz.CalcolaDySuDxMinMax(krx2, krz2)
@@ -1224,84 +1235,84 @@ Public NotInheritable Class Fs3EleMollaNonLin
      rdr.Read()
      If rdr.Depth <= depth Then Exit Sub
     Loop
-    m_ltx.ConvertiDaXml(rdr, ns_uri)
+    m_ltx = New MatFunLineaSpezzata() : m_ltx.ConvertiDaXml(rdr, ns_uri)
    End If
    If Not ltynull Then
     Do While rdr.NodeType <> XmlNodeType.Element
      rdr.Read()
      If rdr.Depth <= depth Then Exit Sub
     Loop
-    m_lty.ConvertiDaXml(rdr, ns_uri)
+    m_lty = New MatFunLineaSpezzata() : m_lty.ConvertiDaXml(rdr, ns_uri)
    End If
    If Not ltznull Then
     Do While rdr.NodeType <> XmlNodeType.Element
      rdr.Read()
      If rdr.Depth <= depth Then Exit Sub
     Loop
-    m_ltz.ConvertiDaXml(rdr, ns_uri)
+    m_ltz = New MatFunLineaSpezzata() : m_ltz.ConvertiDaXml(rdr, ns_uri)
    End If
    If Not lrxnull Then
     Do While rdr.NodeType <> XmlNodeType.Element
      rdr.Read()
      If rdr.Depth <= depth Then Exit Sub
     Loop
-    m_lrx.ConvertiDaXml(rdr, ns_uri)
+    m_lrx = New MatFunLineaSpezzata() : m_lrx.ConvertiDaXml(rdr, ns_uri)
    End If
    If Not lrynull Then
     Do While rdr.NodeType <> XmlNodeType.Element
      rdr.Read()
      If rdr.Depth <= depth Then Exit Sub
     Loop
-    m_lry.ConvertiDaXml(rdr, ns_uri)
+    m_lry = New MatFunLineaSpezzata() : m_lry.ConvertiDaXml(rdr, ns_uri)
    End If
    If Not lrznull Then
     Do While rdr.NodeType <> XmlNodeType.Element
      rdr.Read()
      If rdr.Depth <= depth Then Exit Sub
     Loop
-    m_lrz.ConvertiDaXml(rdr, ns_uri)
+    m_lrz = New MatFunLineaSpezzata() : m_lrz.ConvertiDaXml(rdr, ns_uri)
    End If
    If Not ptxnull Then
     Do While rdr.NodeType <> XmlNodeType.Element
      rdr.Read()
      If rdr.Depth <= depth Then Exit Sub
     Loop
-    m_ptx.ConvertiDaXml(rdr, ns_uri)
+    m_ptx = New MatFunLineaSpezzata.Posizione() : m_ptx.ConvertiDaXml(rdr, ns_uri)
    End If
    If Not ptynull Then
     Do While rdr.NodeType <> XmlNodeType.Element
      rdr.Read()
      If rdr.Depth <= depth Then Exit Sub
     Loop
-    m_pty.ConvertiDaXml(rdr, ns_uri)
+    m_pty = New MatFunLineaSpezzata.Posizione() : m_pty.ConvertiDaXml(rdr, ns_uri)
    End If
    If Not ptznull Then
     Do While rdr.NodeType <> XmlNodeType.Element
      rdr.Read()
      If rdr.Depth <= depth Then Exit Sub
     Loop
-    m_ptz.ConvertiDaXml(rdr, ns_uri)
+    m_ptz = New MatFunLineaSpezzata.Posizione() : m_ptz.ConvertiDaXml(rdr, ns_uri)
    End If
    If Not prxnull Then
     Do While rdr.NodeType <> XmlNodeType.Element
      rdr.Read()
      If rdr.Depth <= depth Then Exit Sub
     Loop
-    m_prx.ConvertiDaXml(rdr, ns_uri)
+    m_prx = New MatFunLineaSpezzata.Posizione() : m_prx.ConvertiDaXml(rdr, ns_uri)
    End If
    If Not prynull Then
     Do While rdr.NodeType <> XmlNodeType.Element
      rdr.Read()
      If rdr.Depth <= depth Then Exit Sub
     Loop
-    m_pry.ConvertiDaXml(rdr, ns_uri)
+    m_pry = New MatFunLineaSpezzata.Posizione() : m_pry.ConvertiDaXml(rdr, ns_uri)
    End If
    If Not prznull Then
     Do While rdr.NodeType <> XmlNodeType.Element
      rdr.Read()
      If rdr.Depth <= depth Then Exit Sub
     Loop
-    m_prz.ConvertiDaXml(rdr, ns_uri)
+    m_prz = New MatFunLineaSpezzata.Posizione() : m_prz.ConvertiDaXml(rdr, ns_uri)
    End If
 
    'Legge fino alla fine dell'elemento

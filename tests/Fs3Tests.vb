@@ -19,6 +19,20 @@ Public Class Fs3Tests
         Return f
     End Function
 
+    ''' <summary>Scrive l'elemento in XML e lo rilegge in una nuova istanza.</summary>
+    Private Shared Function RiletturaXml(Of T As {Fs3Elemento, New})(e As T) As T
+        Dim sb As New System.Text.StringBuilder
+        Using w As XmlWriter = XmlWriter.Create(sb)
+            e.ConvertiInXml(w, "urn:midevan:fs3")
+        End Using
+        Dim letto As New T()
+        Using r As XmlReader = XmlReader.Create(New StringReader(sb.ToString()))
+            r.MoveToContent()
+            letto.ConvertiDaXml(r, "urn:midevan:fs3")
+        End Using
+        Return letto
+    End Function
+
     <Fact>
     Public Sub J25_TreppiedeConMollaLineare()
         ' Vertice (0, 0, 4) su tre aste lunghe 5 con piedi a raggio 3; EA = 1E5.
@@ -54,6 +68,39 @@ Public Class Fs3Tests
         Next
         ' Equilibrio: reazioni + forza della molla (9600 * 0.00625 = 60) = carico.
         Vicino(0, rx, 0.00001) : Vicino(0, ry, 0.00001) : Vicino(300, rz + 60, 0.00001)
+
+        ' Una molla con la sola rigidezza Z, RX o RY non ha "rigidezze tutte nulle".
+        Assert.Equal(0, New Fs3EleMolla(0, 0, 1000, 0, 0, 0, "kz", v).Controlla())
+        Assert.Equal(0, New Fs3EleMolla(0, 0, 0, 1000, 0, 0, "krx", v).Controlla())
+        Assert.Equal(0, New Fs3EleMolla(0, 0, 0, 0, 1000, 0, "kry", v).Controlla())
+
+        ' Barra di torsione L = 2, G Jp = 100, coppia 10 sull'asse: rotazione 0.2 e reazione -10
+        ' lungo X, Y e Z (la coppia Y era passata col segno cambiato).
+        For d As Integer = 0 To 2
+            Dim mt As New Fs3Modello()
+            Dim a As Fs3Nodo = mt.AggiungiNodo(0, 0, 0)
+            Dim b As Fs3Nodo = mt.AggiungiNodo(If(d = 0, 2, 0), If(d = 1, 2, 0), If(d = 2, 2, 0))
+            a.VincolatoTx = True : a.VincolatoTy = True : a.VincolatoTz = True : BloccaRotazioni(a)
+            b.VincolatoTx = True : b.VincolatoTy = True : b.VincolatoTz = True
+            b.VincolatoRx = d <> 0 : b.VincolatoRy = d <> 1 : b.VincolatoRz = d <> 2
+            mt.AggiungiEleAsta(100000, 100, 1, 1, "barra", a, b)
+            b.AggiungiForze(0, 0, 0, If(d = 0, 10, 0), If(d = 1, 10, 0), If(d = 2, 10, 0))
+            sol.Calcola(mt)
+            Vicino(0.2, {b.RotazioneX, b.RotazioneY, b.RotazioneZ}(d))
+            Vicino(-10, {a.ReazioneCx, a.ReazioneCy, a.ReazioneCz}(d), 0.00001)
+        Next
+        ' Barra lungo (1, 2, 2), G Jp / L = 50, molla rotazionale 50 in punta, coppia 50 sull'asse:
+        ' la rotazione e' 0.5 lungo l'asse.
+        Dim mo As New Fs3Modello()
+        Dim o As Fs3Nodo = mo.AggiungiNodo(0, 0, 0)
+        Dim c As Fs3Nodo = mo.AggiungiNodo(1, 2, 2)
+        o.VincolatoTx = True : o.VincolatoTy = True : o.VincolatoTz = True : BloccaRotazioni(o)
+        c.VincolatoTx = True : c.VincolatoTy = True : c.VincolatoTz = True
+        mo.AggiungiEleAsta(100000, 150, 1, 1, "barra", o, c)
+        mo.AggiungiEleMolla(0, 0, 0, 50, 50, 50, "molla", c)
+        c.AggiungiForze(0, 0, 0, 50 / 3, 100 / 3, 100 / 3)
+        sol.Calcola(mo)
+        Vicino(0.5 / 3, c.RotazioneX) : Vicino(1 / 3, c.RotazioneY) : Vicino(1 / 3, c.RotazioneZ)
     End Sub
 
     <Fact>
@@ -67,10 +114,19 @@ Public Class Fs3Tests
         BloccaRotazioni(a)
         b.VincolatoTx = True : b.VincolatoTy = True
         BloccaRotazioni(b)
-        m.AggiungiEleAstaNonLin(Bilineare(0.01, 100, 1, 1090), 10000, 0, 1, 0, "asta", a, b)
+        Dim asta As Fs3EleAstaNonLin = m.AggiungiEleAstaNonLin(Bilineare(0.01, 100, 1, 1090), 10000, 0, 1, 0, "asta", a, b)
         m.AggiungiEleMollaNonLin(Nothing, 0, Nothing, 0, Bilineare(0.01, 50, 10, 50), 5000,
                                  Nothing, 0, Nothing, 0, Nothing, 0, "molla", b)
         b.AggiungiForze(0, 0, 200, 0, 0, 0)
+        ' Stessa curva (pendenza 50000) su TX, TZ, RX e RZ con k = 0: la rigidezza viene dalla
+        ' curva in tutte le direzioni (prima solo TX, TY e RZ).
+        Dim c As Fs3Nodo = m.AggiungiNodo(5, 0, 0)
+        c.VincolatoTy = True : c.VincolatoRy = True
+        Dim mc As Fs3EleMollaNonLin = m.AggiungiEleMollaNonLin(Bilineare(0.01, 500, 1, 50000), 0, Nothing, 0,
+            Bilineare(0.01, 500, 1, 50000), 0, Bilineare(0.01, 500, 1, 50000), 0, Nothing, 0, Bilineare(0.01, 500, 1, 50000), 0, "curve", c)
+        c.AggiungiForze(300, 0, 300, 0, 0, 0)
+        Vicino(50000, mc.RigidezzaKtZ) : Vicino(50000, mc.RigidezzaKrX)
+        Assert.Equal(0, mc.Controlla())
 
         Dim sol As New Fs3Solutore()
         sol.NonLineareAvvia(m)
@@ -84,6 +140,15 @@ Public Class Fs3Tests
         Assert.True(err <= 0.000000001, "nessuna convergenza: errore " & err)
         Vicino(0.12, b.SpostamentoZ, 0.00001)
         Vicino(-150, a.ReazioneFz, 0.001)
+        Vicino(0.006, c.SpostamentoX, 0.00001) : Vicino(0.006, c.SpostamentoZ, 0.00001)
+
+        ' Rilettura XML in una nuova istanza (prima NullReferenceException: curva e posizione
+        ' non venivano create).
+        Dim al As Fs3EleAstaNonLin = RiletturaXml(asta)
+        Assert.Equal(asta.LeggeEpsNor, al.LeggeEpsNor)
+        Dim ml As Fs3EleMollaNonLin = RiletturaXml(mc)
+        Assert.Equal(mc.LeggeKrZ, ml.LeggeKrZ)
+        Assert.Equal(mc.LeggeKtZ, ml.LeggeKtZ) : Vicino(50000, ml.RigidezzaKrX)
     End Sub
 
     <Fact>
