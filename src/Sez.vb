@@ -55,7 +55,7 @@ Public Module Sez
         ' not reported; the outer loop just continues.
         For j = 0 To 499
             CalcolaReazioneSezRettaTA(basx, alty, Edef_c, afer, Edef_c * taAcc, Defa, Defk, N_res, Mx_res)
-            If Abs(Norz - N_res) < Dam And Abs(Momx - Mx_res) < 0.000001 Then Exit For 'ok
+            If Abs(Norz - N_res) < Dam And Abs(Momx - Mx_res) < Dfi Then Exit For 'ok
             Defk = Defk + (Momx - Mx_res) / (Jref * Edef_c)
             For k = 0 To 99
                 CalcolaReazioneSezRettaTA(basx, alty, Edef_c, afer, Edef_c * taAcc, Defa, Defk, N_res, Mx_res)
@@ -149,7 +149,7 @@ Public Module Sez
         For j = 0 To 499
             CalcolaReazioneSezRettaSL(basx, alty, Ecu, Ec2, Lam, fcd, afer, _
                                     fyd_co, Esyd, fyd_tr, Esu, Defa, Defk, NN, MM)
-            If Abs(Norz - NN) < Dam And Abs(Momx - MM) < 0.000001 Then Exit For 'ok
+            If Abs(Norz - NN) < Dam And Abs(Momx - MM) < Dfi Then Exit For 'ok
             Defk = Defk + (Momx - MM) / (Jref * bxfak)
             For k = 0 To 99
                 CalcolaReazioneSezRettaSL(basx, alty, Ecu, Ec2, Lam, fcd, afer, _
@@ -269,6 +269,7 @@ Public Class SezInsRisVerMNTA
     'Clona
     Public Shadows Function Clone() As SezInsRisVerMNTA
         Dim copia As New SezInsRisVerMNTA
+        copia.m_defo = m_defo.Clone()
         ' Each value is cloned, so the copy shares no SezRisVerMNTA with the source.
         For Each coppia As KeyValuePair(Of String, SezRisVerMNTA) In Dati
             copia.Dati.Add(coppia.Key, coppia.Value.Clone)
@@ -435,6 +436,7 @@ Public Class SezInsRisVerMNSLU
     'Clona
     Public Shadows Function Clone() As SezInsRisVerMNSLU
         Dim copia As New SezInsRisVerMNSLU
+        copia.m_defo = m_defo.Clone()
         For Each coppia As KeyValuePair(Of String, SezRisVerMNSLU) In Dati
             ' Each value is cloned, so the copy shares no SezRisVerMNSLU with the source.
             copia.Dati.Add(coppia.Key, coppia.Value.Clone)

@@ -41,6 +41,8 @@ Public Class SectionsTests
         Vicino(-127506.4, ra.TensioneMinima)
         Assert.Equal(0.0, ra.TensioneMassima)
         Assert.True(ra.TensAmmRispettata())
+        ' Clone copiava i risultati ma non il piano di deformazione.
+        Assert.True(ris.Clone().DefoSezione = ris.DefoSezione)
     End Sub
 
     <Fact>
@@ -97,6 +99,18 @@ Public Class SectionsTests
         Assert.True(rp.DefoSezione.MuX > 0)
         Vicino(-rp.DefoSezione.MuX, rn.DefoSezione.MuX, 0.001)
         Vicino(rp.DefoSezione.LambdaZ, rn.DefoSezione.LambdaZ, 0.001)
+        ' Clone copiava i risultati ma non il piano di deformazione.
+        Assert.True(rp.Clone().DefoSezione = rp.DefoSezione)
+        ' Momento confrontato con 1e-6 fisso invece di Dfi: 2 Ø16 sopra e 3 Ø20 sotto a y = ±0.21,
+        ' barre incrudenti, M = 149.8 (barre appena snervate) non convergeva. M = 150.7 non converge
+        ' ancora in 500 passi.
+        Dim afp As New SdcInsAreeFerri()
+        afp.Aggiungi(-0.1, 0.21, 0.016) : afp.Aggiungi(0.1, 0.21, 0.016)
+        afp.Aggiungi(-0.1, -0.21, 0.02) : afp.Aggiungi(0, -0.21, 0.02) : afp.Aggiungi(0.1, -0.21, 0.02)
+        Dim accp As New SezMatBarreSLU("B450", 391304.0 / 210000000.0, 391304.0, 0.01, 420000.0, 210000000.0, 78.5)
+        Dim rq As New SezInsRisVerMNSLU()
+        Assert.True(Sez.CalcolaDefoSezRettaSLU(B, H, afp, cls, accp, 0, 149.8, rq))
+        Assert.True(rq("B450").DefoMassima > 391304.0 / 210000000.0)
 
         ' Oltre la resistenza (fcd b h + fyd As = 2616.7 kN) non c'e' equilibrio: False, ris invariato.
         Dim ris2 As New SezInsRisVerMNSLU()
