@@ -620,9 +620,11 @@ Public NotInheritable Class SdcTensoreTens
         ' so phi lies in [0, PI/3]. With that range, cos(phi) >= cos(2*PI/3 - phi) >=
         ' cos(2*PI/3 + phi), which gives the ordering s1 >= s2 >= s3 without any sort.
         ' Example: Sx=3, Sy=2, Sz=1 with no shear gives j2=1 and j3=0, so phi=PI/6,
-        ' rap=1.1547, and s1=3, s2=2, s3=1.
+        ' rap=1.1547, and s1=3, s2=2, s3=1. Rounding can put tmp just outside [-1, 1], so it is
+        ' clamped; with j2 = 0 (hydrostatic) rap is 0 and the three equal the mean.
         tmp = Math.Sqrt(27.0#) / 2.0# * (j3 / Math.Pow(j2, 3 / 2))
-        phi = Math.Acos(tmp) / 3.0#
+        If j2 <= 0.0# Then j2 = 0.0# : tmp = 1.0#
+        phi = Math.Acos(Math.Max(-1.0#, Math.Min(1.0#, tmp))) / 3.0#
         Dim rap As Double 'raggio cerchio p.g
         rap = 2.0# * Math.Sqrt(j2 / 3.0#)
 
@@ -919,9 +921,10 @@ Public NotInheritable Class SdcCerchioMohr
     Public Sub TensioneSuPiano(ByVal teta As Double, ByRef sig As Double, ByRef tau As Double)
         Dim s1 As Double, s2 As Double, angp As Double
         TensioniPrincipali(s1, s2)
-        angp = AngoloPianiPrincipali()
-        ' teta is shifted by the principal plane angle, so that CerchioMohrTensione receives
-        ' an angle measured from that plane.
+        angp = 0.5 * Math.Atan2(-2.0# * m_txy, m_sx - m_sy)
+        ' teta is shifted by the angle of the s1 plane, so that CerchioMohrTensione receives
+        ' an angle measured from that plane. Atan2 gives the s1 plane also when sx < sy
+        ' (AngoloPianiPrincipali does so only when sx > sy), and 0 when sx = sy and txy = 0.
         SdcDefoTens.CerchioMohrTensione(s1, s2, teta - angp, sig, tau)
     End Sub
 

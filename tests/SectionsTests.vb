@@ -205,6 +205,19 @@ Public Class SectionsTests
         Vicino(10, sig) : Vicino(3, tau)
         c.TensioneSuPiano(c.AngoloPianiPrincipali(), sig, tau)
         Vicino(11, sig) : Vicino(0, tau)
+
+        ' Monoassiale e idrostatico davano NaN (cos 3phi appena oltre 1; j2 = 0).
+        Call New SdcTensoreTens(7, 0, 0, 0, 0, 0, 0, 0, 0).TensioniPrincipali(s1, s2, s3)
+        Vicino(7, s1) : Vicino(0, s2) : Vicino(0, s3)
+        Call New SdcTensoreTens(-20, 0, 0, 0, -20, 0, 0, 0, -20).TensioniPrincipali(s1, s2, s3)
+        Vicino(-20, s1) : Vicino(-20, s2) : Vicino(-20, s3)
+        ' Con sx < sy teta = 0 dava la tensione sul piano y; sx = sy, txy = 0 dava NaN.
+        Call New SdcCerchioMohr(-40, 20, -25).TensioneSuPiano(0, sig, tau)
+        Vicino(-40, sig) : Vicino(-25, tau)
+        Call New SdcCerchioMohr(2, 10, 3).TensioneSuPiano(0, sig, tau)
+        Vicino(2, sig) : Vicino(3, tau)
+        Call New SdcCerchioMohr(5, 5, 0).TensioneSuPiano(0, sig, tau)
+        Vicino(5, sig) : Vicino(0, tau)
     End Sub
 
     <Fact>
