@@ -1345,7 +1345,7 @@ Public Module Sdc
         ' The distortion terms add to the quadratic and linear coefficients. With ei0 = ei1 = 0
         ' this reduces to the overload above.
         sx3 = sx3 + (p0x * lun + aEA * (ei1 - ei0)) / (2.0! * EAl) * xx
-        sx3 = sx3 - ((2.0! * p0x + p1x) * lun2 + (sx0 - sx1) * 6.0! * aEA + 3.0! * EAl * (ei0 - ei1)) / (6.0! * EAl) * x
+        sx3 = sx3 - ((2.0! * p0x + p1x) * lun2 + (sx0 - sx1) * 6.0! * aEA + 3.0! * EAl * (ei1 - ei0)) / (6.0! * EAl) * x
         sx3 = sx3 + sx0
         DeformazioneAssialeTrave = sx3
 

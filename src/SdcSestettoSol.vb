@@ -252,11 +252,11 @@ Imports System.Xml
 	''' <param name="p">Punto in cui si considerano i momenti</param>
 	''' <remarks></remarks>
 	Public Sub Somma(ByVal pas As G3dPunto, ByVal f As G3dVettore, ByVal p As G3dPunto)
-		' The arm runs from pas to p, so the added moment is (p - pas) × f. Example: pas =
-		' (0,0,0), p = (0,1,0) and f = (0,0,5) give dy = 1 and Mx += 5.
-		Dim dx As Double = p.x - pas.x
-		Dim dy As Double = p.y - pas.y
-		Dim dz As Double = p.z - pas.z
+		' The arm runs from p to pas, so the added moment is (pas - p) × f, as in Trasporta.
+		' Example: pas = (0,0,0), p = (0,1,0) and f = (0,0,5) give dy = -1 and Mx += -5.
+		Dim dx As Double = pas.x - p.x
+		Dim dy As Double = pas.y - p.y
+		Dim dz As Double = pas.z - p.z
 		m_Mx += dy * f.w - dz * f.v
 		m_My += dz * f.u - dx * f.w
 		m_Mz += dx * f.v - dy * f.u

@@ -141,6 +141,8 @@ Public Class SectionsTests
         Dim yl As Double = 160.0 / 16800.0, rl As Double = 80.0 / 12600.0
         Vicino(170.0 / 50400.0, Sdc.LineaElasticaTrave(2, 0.00001, 210000000.0, 0, 0, rl, yl, 10, 10, 1))
         Vicino(20.0, Sdc.MomentoFlettenteTrave(2, 0.00001, 210000000.0, 0, 0, rl, yl, 10, 10, 0))
+        ' Distorsione variabile (ei0 = 0, ei1 = 0.004): l'estremo finale resta in sx1 = 0 (era 0.008).
+        Vicino(0.0, Sdc.DeformazioneAssialeTrave(2, 1, 1, 0, 0, 0, 0, 0, 0.004, 2))
 
         ' Trave infinita alla Winkler, k = 30000, EJ = 93750, P = 100: beta = (k/4EJ)^0.25,
         ' abbassamento P beta / (2k) e momento -P / (4 beta) sotto il carico.
@@ -244,6 +246,10 @@ Public Class SectionsTests
         Vicino(20, st.MomX) : Assert.Equal(0.0, s.MomX)
         Dim r As SdcSestettoSol = New SdcSestettoSol(1, 0, 0, 0, 0, 0).RuotatoK(Math.PI / 2)
         Vicino(0, r.NorX) : Vicino(-1, r.NorY)
+        ' Forza (0, 0, 5) in pas = 0, momento rispetto a p = (0, 1, 0): (pas - p) x f, Mx = -5 (era +5).
+        Dim sm As New SdcSestettoSol()
+        sm.Somma(G3dPunto.Zero, New G3dVettore(0, 0, 5), New G3dPunto(0, 1, 0))
+        Vicino(-5, sm.MomX) : Vicino(5, sm.NorZ)
 
         ' Andata e ritorno XML di tutti i record in un unico documento.
         Dim originali As IXmlConvertibile() = {af, st, New SdcTernaSpo(1.5, -2, 0.25),
