@@ -22,8 +22,8 @@ Public NotInheritable Class CtlTuboConElicaPalo
   ''' </summary>
   Private m_dfe As Double = 0          ' Memorizza il diametro Esterno del fusto
   ''' <summary>
-  ''' AreaLorda uses this only when a helix is present. Whether a helix is present is decided from
-  ''' m_pe, m_sei and m_see, not from this diameter.
+  ''' AreaLorda uses this only when a helix is present: m_pe, m_sei, m_see and this diameter are
+  ''' all positive. 0 means a tube without helix.
   ''' </summary>
   Private m_dee As Double = 0          ' Memorizza il diametro Esterno dell'elica
   Private m_sei As Double = 0          ' Memorizza lo spessore interno dell'elica
@@ -353,10 +353,10 @@ Public NotInheritable Class CtlTuboConElicaPalo
   ''' <remarks></remarks>
   Public Function AreaLorda() As Double
 
-    ' The helix counts only when the pitch and both helix thicknesses are positive. Then the
-    ' gross area is the circle of the helix diameter; a zero or negative value in any of the
-    ' three falls back to the circle of the shaft outer diameter.
-    If m_pe > 0 AndAlso m_sei > 0 AndAlso m_see > 0 Then
+    ' The helix counts only when the pitch, both helix thicknesses and the helix diameter are
+    ' positive. Then the gross area is the circle of the helix diameter; a zero or negative value
+    ' in any of the four falls back to the circle of the shaft outer diameter.
+    If m_pe > 0 AndAlso m_sei > 0 AndAlso m_see > 0 AndAlso m_dee > 0 Then
       Return G2d.AreaCerchio(m_dee)
     Else
       Return G2d.AreaCerchio(m_dfe)

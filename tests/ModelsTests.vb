@@ -35,6 +35,8 @@ Public Class ModelsTests
         tubi.CtlOrdinaPerDiametroEsternoFustoCres()
         Assert.Equal("piccolo", tubi(0).Nome)
         Assert.Equal(1, tubi.TcePredefinito)
+        ' Tubo senza elica (diametro esterno elica 0): area lorda del fusto, non 0.
+        Assert.Equal(153.28, New CtlTuboConElicaPalo("senza elica", "", 30, 12, 13.97, 0, 1.2, 0.6, 28, Drawing.Color.Black).AreaLorda(), 2)
 
         Dim nf As String = Path.GetTempFileName()
         Ctl.Scrivi(nf, cavi)
