@@ -41,6 +41,8 @@ Public Class SectionsTests
         Vicino(-127506.4, ra.TensioneMinima)
         Assert.Equal(0.0, ra.TensioneMassima)
         Assert.True(ra.TensAmmRispettata())
+        ' Clone copiava i risultati ma non il piano di deformazione.
+        Assert.True(ris.Clone().DefoSezione = ris.DefoSezione)
     End Sub
 
     <Fact>
@@ -97,6 +99,18 @@ Public Class SectionsTests
         Assert.True(rp.DefoSezione.MuX > 0)
         Vicino(-rp.DefoSezione.MuX, rn.DefoSezione.MuX, 0.001)
         Vicino(rp.DefoSezione.LambdaZ, rn.DefoSezione.LambdaZ, 0.001)
+        ' Clone copiava i risultati ma non il piano di deformazione.
+        Assert.True(rp.Clone().DefoSezione = rp.DefoSezione)
+        ' Momento confrontato con 1e-6 fisso invece di Dfi: 2 Ø16 sopra e 3 Ø20 sotto a y = ±0.21,
+        ' barre incrudenti, M = 149.8 (barre appena snervate) non convergeva. M = 150.7 non converge
+        ' ancora in 500 passi.
+        Dim afp As New SdcInsAreeFerri()
+        afp.Aggiungi(-0.1, 0.21, 0.016) : afp.Aggiungi(0.1, 0.21, 0.016)
+        afp.Aggiungi(-0.1, -0.21, 0.02) : afp.Aggiungi(0, -0.21, 0.02) : afp.Aggiungi(0.1, -0.21, 0.02)
+        Dim accp As New SezMatBarreSLU("B450", 391304.0 / 210000000.0, 391304.0, 0.01, 420000.0, 210000000.0, 78.5)
+        Dim rq As New SezInsRisVerMNSLU()
+        Assert.True(Sez.CalcolaDefoSezRettaSLU(B, H, afp, cls, accp, 0, 149.8, rq))
+        Assert.True(rq("B450").DefoMassima > 391304.0 / 210000000.0)
 
         ' Oltre la resistenza (fcd b h + fyd As = 2616.7 kN) non c'e' equilibrio: False, ris invariato.
         Dim ris2 As New SezInsRisVerMNSLU()
@@ -127,6 +141,8 @@ Public Class SectionsTests
         Dim yl As Double = 160.0 / 16800.0, rl As Double = 80.0 / 12600.0
         Vicino(170.0 / 50400.0, Sdc.LineaElasticaTrave(2, 0.00001, 210000000.0, 0, 0, rl, yl, 10, 10, 1))
         Vicino(20.0, Sdc.MomentoFlettenteTrave(2, 0.00001, 210000000.0, 0, 0, rl, yl, 10, 10, 0))
+        ' Distorsione variabile (ei0 = 0, ei1 = 0.004): l'estremo finale resta in sx1 = 0 (era 0.008).
+        Vicino(0.0, Sdc.DeformazioneAssialeTrave(2, 1, 1, 0, 0, 0, 0, 0, 0.004, 2))
 
         ' Trave infinita alla Winkler, k = 30000, EJ = 93750, P = 100: beta = (k/4EJ)^0.25,
         ' abbassamento P beta / (2k) e momento -P / (4 beta) sotto il carico.
@@ -191,6 +207,19 @@ Public Class SectionsTests
         Vicino(10, sig) : Vicino(3, tau)
         c.TensioneSuPiano(c.AngoloPianiPrincipali(), sig, tau)
         Vicino(11, sig) : Vicino(0, tau)
+
+        ' Monoassiale e idrostatico davano NaN (cos 3phi appena oltre 1; j2 = 0).
+        Call New SdcTensoreTens(7, 0, 0, 0, 0, 0, 0, 0, 0).TensioniPrincipali(s1, s2, s3)
+        Vicino(7, s1) : Vicino(0, s2) : Vicino(0, s3)
+        Call New SdcTensoreTens(-20, 0, 0, 0, -20, 0, 0, 0, -20).TensioniPrincipali(s1, s2, s3)
+        Vicino(-20, s1) : Vicino(-20, s2) : Vicino(-20, s3)
+        ' Con sx < sy teta = 0 dava la tensione sul piano y; sx = sy, txy = 0 dava NaN.
+        Call New SdcCerchioMohr(-40, 20, -25).TensioneSuPiano(0, sig, tau)
+        Vicino(-40, sig) : Vicino(-25, tau)
+        Call New SdcCerchioMohr(2, 10, 3).TensioneSuPiano(0, sig, tau)
+        Vicino(2, sig) : Vicino(3, tau)
+        Call New SdcCerchioMohr(5, 5, 0).TensioneSuPiano(0, sig, tau)
+        Vicino(5, sig) : Vicino(0, tau)
     End Sub
 
     <Fact>
@@ -217,6 +246,10 @@ Public Class SectionsTests
         Vicino(20, st.MomX) : Assert.Equal(0.0, s.MomX)
         Dim r As SdcSestettoSol = New SdcSestettoSol(1, 0, 0, 0, 0, 0).RuotatoK(Math.PI / 2)
         Vicino(0, r.NorX) : Vicino(-1, r.NorY)
+        ' Forza (0, 0, 5) in pas = 0, momento rispetto a p = (0, 1, 0): (pas - p) x f, Mx = -5 (era +5).
+        Dim sm As New SdcSestettoSol()
+        sm.Somma(G3dPunto.Zero, New G3dVettore(0, 0, 5), New G3dPunto(0, 1, 0))
+        Vicino(-5, sm.MomX) : Vicino(5, sm.NorZ)
 
         ' Andata e ritorno XML di tutti i record in un unico documento.
         Dim originali As IXmlConvertibile() = {af, st, New SdcTernaSpo(1.5, -2, 0.25),
