@@ -140,11 +140,12 @@ Public Class CtrProgressoTondo
         Dim g As Graphics = e.Graphics
         g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
         '
-        ' Corona quadrata centrata nel controllo.
-        Dim lato As Integer = Math.Min(Me.ClientSize.Width, Me.ClientSize.Height) - 2
-        If lato <= 2 Then Exit Sub
-        Dim x0 As Integer = (Me.ClientSize.Width - lato) \ 2
-        Dim y0 As Integer = (Me.ClientSize.Height - lato) \ 2
+        ' Corona lungo il bordo del controllo, così incornicia ciò che gli sta sopra al centro.
+        Dim lw As Integer = Me.ClientSize.Width - 2
+        Dim lh As Integer = Me.ClientSize.Height - 2
+        If lw <= 2 OrElse lh <= 2 Then Exit Sub
+        Dim x0 As Integer = 1
+        Dim y0 As Integer = 1
         '
         ' Spicchi: angolo iniziale in alto, verso orario, con uno stacco tra uno e l'altro.
         Dim ang As Single = 360.0F / m_num_pas
@@ -161,7 +162,7 @@ Public Class CtrProgressoTondo
                 End If
             End If
             Using b As New SolidBrush(col)
-                g.FillPie(b, x0, y0, lato, lato, -90.0F + i * ang + stacco / 2.0F, ang - stacco)
+                g.FillPie(b, x0, y0, lw, lh, -90.0F + i * ang + stacco / 2.0F, ang - stacco)
             End Using
         Next
         '
@@ -175,9 +176,8 @@ Public Class CtrProgressoTondo
             Case Else
                 fraz = 0.6F
         End Select
-        Dim dc As Single = lato * fraz
         Using b As New SolidBrush(m_col_sfc)
-            g.FillEllipse(b, x0 + (lato - dc) / 2.0F, y0 + (lato - dc) / 2.0F, dc, dc)
+            g.FillEllipse(b, x0 + lw * (1.0F - fraz) / 2.0F, y0 + lh * (1.0F - fraz) / 2.0F, lw * fraz, lh * fraz)
         End Using
         '
     End Sub

@@ -200,6 +200,21 @@ Public Class FormsTests
         Assert.Contains("msg due", conMsg)
         Assert.DoesNotContain("errore uno", senzaErr)
         Assert.Contains("avviso uno", senzaErr)
+        ' L'anello di attività, sotto il tasto Chiudi, lo incornicia: spicchi a sinistra, a destra, sopra e sotto.
+        Dim prt As CtrProgressoTondo = Trova(Of CtrProgressoTondo)(frm, "c_prt")
+        Dim tasto As Rectangle = Trova(Of Control)(frm, "c_ok").Bounds
+        tasto.Offset(-prt.Left, -prt.Top)
+        Dim lati(3) As Integer
+        Using bmp As New Bitmap(prt.Width, prt.Height)
+            prt.DrawToBitmap(bmp, New Rectangle(Point.Empty, prt.Size))
+            For x As Integer = 0 To bmp.Width - 1
+                For y As Integer = 0 To bmp.Height - 1
+                    If tasto.Contains(x, y) OrElse bmp.GetPixel(x, y).ToArgb() = prt.BackColor.ToArgb() Then Continue For
+                    lati(If(x < tasto.Left, 0, If(x >= tasto.Right, 1, If(y < tasto.Top, 2, 3)))) += 1
+                Next
+            Next
+        End Using
+        Assert.All(lati, Sub(n) Assert.True(n > 20, String.Join(" ", lati)))
         frm.Dispose()
     End Sub
 
