@@ -86,7 +86,7 @@ Public Class FrmMsgEsecuzioneBgt
         m_del_fun = Nothing
         m_bpc = False
         m_emr = New Queue
-        ' By default the form closes by itself only when m_asc reports no errors.
+        ' By default the form closes by itself only when it has counted no errors.
         m_opc = OpzioniChiusura.ChiudiSeNessunErrore
         m_iaec = DateTime.Now
         m_itec = m_iaec
@@ -492,8 +492,7 @@ Public Class FrmMsgEsecuzioneBgt
         c_tim.Enabled = False
         Select Case m_opc
             Case OpzioniChiusura.ChiudiSeNessunErrore
-                ' This test reads NumeroErrori from m_asc, not m_n_err.
-                If ErrAscoltatoreEstesoI.NumeroErrori <= 0 Then
+                If m_n_err <= 0 Then
                     DialogResult = Windows.Forms.DialogResult.OK
                     Me.Close()
                     Exit Sub

@@ -216,6 +216,28 @@ Public Class FormsTests
         End Using
         Assert.All(lati, Sub(n) Assert.True(n > 20, String.Join(" ", lati)))
         frm.Dispose()
+
+        ' ChiudiSeNessunErrore decide sul conto "Errori" della finestra, non su quello del compito:
+        ' un'eccezione o un messaggio di errore la lasciano aperta, un solo avviso la chiude con OK.
+        Dim esegui = Function(fun As FrmMsgEsecuzioneBgt.FunzioneAvvio) As String
+                         Using f As New FrmMsgEsecuzioneBgt()
+                             f.MsgFunzioneAvvio = fun
+                             Dim aperta As String = Nothing
+                             Using tim As System.Windows.Forms.Timer = Sorveglia(Function()
+                                                                                     Dim ok As System.Windows.Forms.Button = Trova(Of System.Windows.Forms.Button)(f, "c_ok")
+                                                                                     If Not ok.Enabled Then Return False
+                                                                                     aperta = Trova(Of System.Windows.Forms.CheckBox)(f, "c_ck_err").Text
+                                                                                     ok.PerformClick()
+                                                                                     Return True
+                                                                                 End Function)
+                                 f.Show(Nothing)
+                             End Using
+                             Return If(aperta, f.DialogResult.ToString())
+                         End Using
+                     End Function
+        Assert.Equal("Errori 1", esegui(Sub(md) Throw New InvalidOperationException("compito fallito")))
+        Assert.Equal("Errori 1", esegui(Sub(md) md.MsgAscoltatore.Messaggio("errore", Msg.TipoMessaggio.Errore)))
+        Assert.Equal("OK", esegui(Sub(md) md.ErrAscoltatore.Errore("solo un avviso", Err.LivelloErrore.Avviso)))
     End Sub
 
     ''' <summary>Ospita il controllo in una finestra, lo avvia con fun e attende la fine.</summary>
