@@ -1024,10 +1024,10 @@ Public Module AppComandiStandard
             End Get
         End Property
         Protected Overrides Function OnEsegui() As String
-            ' Each listed index is passed on in the order typed. A repeated index, as in "1 1",
-            ' calls CadSelCreaLivello twice.
+            ' Each listed index is passed on in the order typed. In replace mode only the first
+            ' level replaces the selection; the next ones add to it.
             For il As Integer = 0 To m_il.Length - 1 Step +1
-                m_cad.CadSelCreaLivello(m_il(il), m_ms)
+                m_cad.CadSelCreaLivello(m_il(il), If(il > 0 AndAlso m_ms = Cad.MCSelezione.Sostituisci, Cad.MCSelezione.Aggiungi, m_ms))
             Next
             Return String.Empty
         End Function

@@ -118,6 +118,14 @@ Public Class CommandsTests
             h.Cad.CadVistaOttimizza(20)
             Assert.False(h.Dipinto(0, 200))
             Assert.True(h.Dipinto(50, 0))
+
+            ' Livelli "0 L2": si selezionano le entita' di entrambi, non solo dell'ultimo
+            h.Cad.AggiungiSegmento(New G2dPunto(0, 50), New G2dPunto(100, 50), "L2", Color.Black)
+            Assert.True(h.Coda.Avvia(New AppComandiStandard.CadSelezionaLivelli(h.Cad, Cad.MCSelezione.Sostituisci)))
+            h.Scrivi("0 L2")
+            Assert.True(h.Coda.Avvia(New AppComandiStandard.CadSelezioneElimina(h.Cad, True)))
+            Assert.False(h.Dipinto(50, 0))
+            Assert.False(h.Dipinto(50, 50))
         End Using
     End Sub
 
