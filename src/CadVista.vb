@@ -23,8 +23,8 @@ Friend Class CadVista
     Friend Shared Function Adatta(ByVal x0 As Double, ByVal y0 As Double, ByVal x1 As Double, ByVal y1 As Double, ByVal r As Rectangle) As CadVista
         Dim dx As Double = Math.Abs(x1 - x0)
         Dim dy As Double = Math.Abs(y1 - y0)
-        Dim w As Double = Math.Max(r.Width, 1)
-        Dim h As Double = Math.Max(r.Height, 1)
+        Dim w As Double = Math.Max(r.Width - 1, 1)
+        Dim h As Double = Math.Max(r.Height - 1, 1)
         Dim s As Double
         If dx <= 0 AndAlso dy <= 0 Then
             s = 1.0

@@ -290,7 +290,7 @@ Public Class CtrMiniCad
     ''' Adatta l'intero disegno al rettangolo di pixel con vertici opposti (x0, y0) e (x1, y1)
     ''' </summary>
     Public Sub CadVistaOttimizza(ByVal x0 As Integer, ByVal y0 As Integer, ByVal x1 As Integer, ByVal y1 As Integer)
-        AdattaEstensione(New Rectangle(Math.Min(x0, x1), Math.Min(y0, y1), Math.Abs(x1 - x0), Math.Abs(y1 - y0)))
+        AdattaEstensione(New Rectangle(Math.Min(x0, x1), Math.Min(y0, y1), Math.Abs(x1 - x0) + 1, Math.Abs(y1 - y0) + 1))
     End Sub
     Private Sub AdattaEstensione(ByVal r As Rectangle)
         Dim x0, y0, x1, y1 As Double

@@ -16,10 +16,10 @@ Public Class CadTests
         Return False
     End Function
 
-    ''' <summary>Controllo 200 x 200 con la vista a 1 pixel per unita' e l'origine al centro.</summary>
+    ''' <summary>Controllo 201 x 201 (pixel da 0 a 200) con la vista a 1 pixel per unita' e l'origine al centro.</summary>
     Private Shared Function MiniCad() As CtrMiniCad
         Dim mc As New CtrMiniCad()
-        mc.Size = New Size(200, 200)
+        mc.Size = New Size(201, 201)
         mc.CadVistaFinestra(-100, -100, 100, 100)
         Return mc
     End Function
@@ -187,6 +187,12 @@ Public Class CadTests
                 Assert.True(ScuroIn(mc, bmp, 50, 40))
                 Assert.False(ScuroVicino(bmp, mc.CadPuntoFormDaReale(60, 40), 3))
             End Using
+            ' Adattato senza margine, il bordo destro del cerchio cade sull'ultima colonna, non oltre
+            mc.CadVistaOttimizza()
+            Assert.Equal(mc.Width - 1, mc.CadPuntoFormDaReale(110, 50).X)
+            Using bmp As Bitmap = Immagine(mc)
+                Assert.True(ScuroIn(mc, bmp, 110, 50))
+            End Using
         End Using
     End Sub
 
@@ -221,9 +227,11 @@ Public Class CadTests
             Assert.Equal(New Point(180, 40), mc.CadPuntoFormDaReale(40, 20))
             ' Zoom 100 % = adattato al controllo (scala 5), con il centro della vista fermo
             Assert.Equal(New Point(100, 100), mc.CadPuntoFormDaReale(20, 5))
+            ' Zoom 200 % (scala 10) con fermo il centro del controllo, (100.5, 100.5): (20, 5), mezzo pixel
+            ' in alto a sinistra di esso a scala 4, ne va a 1.25 pixel
             mc.CadVistaScala(2.0)
-            Assert.Equal(New Point(100, 100), mc.CadPuntoFormDaReale(20, 5))
-            Assert.Equal(New Point(200, 100), mc.CadPuntoFormDaReale(30, 5))
+            Assert.Equal(New Point(99, 99), mc.CadPuntoFormDaReale(20, 5))
+            Assert.Equal(New Point(199, 99), mc.CadPuntoFormDaReale(30, 5))
         End Using
     End Sub
 
@@ -247,7 +255,7 @@ Public Class CadTests
     <Fact>
     Public Sub TrappolaPuntiChiave()
         Using mc As New MiniCadMouse()
-            mc.Size = New Size(200, 200)
+            mc.Size = New Size(201, 201)
             mc.CadVistaFinestra(-100, -100, 100, 100)
             mc.AggiungiSegmento(New G2dPunto(10, 10), New G2dPunto(60, 10), String.Empty, Color.Black)
             mc.CadTrappolaPuntoChiave = New G2dPunto(-50, -50)
