@@ -151,15 +151,23 @@ Public Class CtrNumero
     End Function
     '
     Private Sub MostraValore()
-        m_txt.Text = m_val.ToString(Globalization.CultureInfo.CurrentCulture)
+        m_txt.Text = TestoValore()
     End Sub
+    '
+    ''' <summary>
+    ''' Testo del valore: un valore venuto da un Single si scrive come quel Single (0.01, non 0.00999999977648258).
+    ''' </summary>
+    Private Function TestoValore() As String
+        If CDbl(CSng(m_val)) = m_val Then Return CSng(m_val).ToString(Globalization.CultureInfo.CurrentCulture)
+        Return m_val.ToString(Globalization.CultureInfo.CurrentCulture)
+    End Function
     '
     ''' <summary>
     ''' Conferma il testo scritto: se è cambiato e rappresenta un numero lo propone, altrimenti (o se
     ''' rifiutato) riporta il testo al valore corrente.
     ''' </summary>
     Private Sub ConfermaTesto()
-        If m_txt.Text = m_val.ToString(Globalization.CultureInfo.CurrentCulture) Then Exit Sub
+        If m_txt.Text = TestoValore() Then Exit Sub
         Dim v As Double
         If Double.TryParse(m_txt.Text, Globalization.NumberStyles.Float Or Globalization.NumberStyles.AllowThousands, Globalization.CultureInfo.CurrentCulture, v) Then
             Accetta(v)

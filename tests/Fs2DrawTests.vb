@@ -121,9 +121,15 @@ Public Class Fs2DrawTests
     Public Sub OpzioniMostrateEModificateNelControllo()
         Dim fdc As New Fs2DisegnoCad
         fdc.NascondiDeformata = True
+        fdc.AzioniTrattoSpessore = 0.01
+        fdc.AzioniTestoAltezza = 0.12
         Using f As New Form(), ctr As New CtrFs2DisegnoCad()
             f.Controls.Add(ctr)
             ctr.Fs2Dati = fdc
+            ' le opzioni Single si leggono come scritte, senza il rumore del Double (0.00999999977648258)
+            Dim testo = Function(n As String) ctr.Controls.Find(n, True)(0).Controls.OfType(Of TextBox)().First().Text
+            Assert.Equal((0.01).ToString(), testo("c_car_trs"))
+            Assert.Equal((0.12).ToString(), testo("c_car_tal"))
             Dim nod As CtrNumero = DirectCast(ctr.Controls.Find("c_dim_nod", True)(0), CtrNumero)
             Dim nde As CheckBox = DirectCast(ctr.Controls.Find("c_dis_nde", True)(0), CheckBox)
             Assert.Equal(10.0, nod.NumValore)
