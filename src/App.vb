@@ -94,12 +94,14 @@ Public Module App
     '
     ''' <summary>
     ''' Scrive la relazione in HTML nel file MideVanRelazione.html della cartella temporanea
-    ''' (sovrascritto a ogni chiamata) e, se apri, lo apre con il programma associato dal sistema.
+    ''' (sovrascritto a ogni chiamata) e, se apri, lo apre con il programma associato dal sistema
+    ''' (fuori da Windows con xdg-open, perché Mono non passa un documento al suo programma).
     ''' </summary>
     Public Sub RelGeneraHtml(ByVal rel As RelRelazione, ByVal apri As Boolean)
         Dim fn As String = IO.Path.Combine(IO.Path.GetTempPath(), "MideVanRelazione.html")
         IO.File.WriteAllText(fn, MideVan.Rel.GeneraHtml(rel), New Text.UTF8Encoding(False))
-        If apri Then Diagnostics.Process.Start(fn)
+        If apri AndAlso Environment.OSVersion.Platform = PlatformID.Win32NT Then Diagnostics.Process.Start(fn)
+        If apri AndAlso Environment.OSVersion.Platform <> PlatformID.Win32NT Then Diagnostics.Process.Start("xdg-open", """" & fn & """")
     End Sub
     '
     ''' <summary>

@@ -217,14 +217,26 @@ Public Class ModelsTests
             End Using
         End Using
 
+        ' Fuori da Windows la relazione si apre con xdg-open: qui uno finto, primo nel PATH, annota il file.
         Dim fn As String = Path.Combine(Path.GetTempPath(), "MideVanRelazione.html")
         File.Delete(fn)
+        Dim dir As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
+        Dim annotato As String = Path.Combine(dir, "aperto.txt"), path0 As String = Environment.GetEnvironmentVariable("PATH")
+        File.WriteAllText(Path.Combine(dir, "xdg-open"), "#!/bin/sh" & vbLf & "printf %s ""$1"" > " & annotato & ".0 && mv " & annotato & ".0 " & annotato & vbLf)
+        Process.Start("chmod", "+x " & Path.Combine(dir, "xdg-open")).WaitForExit()
+        Environment.SetEnvironmentVariable("PATH", dir & ":" & path0)
         Try
             AppMod.ModelCreaRelazioneAutonoma(m, New Model.IndicazioniRelazione())
-        Catch ex As System.ComponentModel.Win32Exception
-            ' Qui nessun programma apre i file HTML: il file è comunque scritto prima.
+        Finally
+            Environment.SetEnvironmentVariable("PATH", path0)
         End Try
         Assert.Contains("<p>Risultato = 8</p>", File.ReadAllText(fn))
+        Dim t0 As DateTime = DateTime.Now
+        While Not File.Exists(annotato) AndAlso (DateTime.Now - t0).TotalSeconds < 10
+            Threading.Thread.Sleep(20)
+        End While
+        Assert.Equal(fn, File.ReadAllText(annotato))
+        Directory.Delete(dir, True)
     End Sub
 
 End Class
