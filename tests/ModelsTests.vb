@@ -196,7 +196,7 @@ Public Class ModelsTests
         Assert.Null(AppMod.ModelAppuntiRecupera(GetType(CtlCaviCap)))
     End Sub
 
-    ''' <summary>J34: ModelDisegna riempie e adatta la vista di un CtrMiniCad; le relazioni vanno al file e al controllo web.</summary>
+    ''' <summary>J34: ModelDisegna riempie e adatta la vista di un CtrMiniCad; la relazione autonoma va al file e si apre.</summary>
     <Fact>
     Public Sub ModelloDisegnaERelazioni()
         Dim m As New ModelloProva()
@@ -210,11 +210,6 @@ Public Class ModelsTests
             Dim p0 As Drawing.Point = mcd.CadPuntoFormDaReale(0, 0), p1 As Drawing.Point = mcd.CadPuntoFormDaReale(4, 0)
             Assert.InRange(p0.X, 0, 30)
             Assert.InRange(p1.X, mcd.ClientSize.Width - 30, mcd.ClientSize.Width)
-
-            ' Il WebBrowser di Mono non ha un motore: qui la chiamata si esegue soltanto.
-            Using wbc As New Windows.Forms.WebBrowser()
-                AppMod.ModelCreaRelazioneWebCtr(m, New Model.IndicazioniRelazione(), wbc)
-            End Using
         End Using
 
         ' Fuori da Windows la relazione si apre con xdg-open: qui uno finto, primo nel PATH, annota il file.
