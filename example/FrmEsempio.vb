@@ -36,7 +36,7 @@ Public Class FrmEsempio
         Controls.Add(lato)
         Controls.Add(CreaMenu())
 
-        ' Collegamenti alla coda dei comandi (shared/gaps/commands.md, "Host wiring").
+        ' Collegamenti alla coda dei comandi.
         AddHandler m_cad.ISCadMouseClick, AddressOf m_coda.DatiCadMouseClick
         AddHandler m_cad.ISCadMouseMove, AddressOf m_coda.DatiCadMouseMove
         AddHandler m_cad.ISCadDoubleClick, AddressOf m_coda.DatiCadDoubleClick
