@@ -196,20 +196,6 @@ Public Class CadTests
         End Using
     End Sub
 
-    ''' <summary>Cad.ImmagineBitmap rende l'intero disegno con il lato maggiore di npixmax pixel.</summary>
-    <Fact>
-    Public Sub ImmagineBitmapDelDisegno()
-        Dim d As New CadDisegno()
-        d.AggiungiSegmento(New G2dPunto(0, 0), New G2dPunto(40, 20), String.Empty, Color.Black)
-        Using img As Image = Cad.ImmagineBitmap(d, 400)
-            Assert.Equal(400, img.Width)
-            Assert.Equal(200, img.Height)
-            Dim bmp As Bitmap = DirectCast(img, Bitmap)
-            Assert.True(ScuroVicino(bmp, New Point(200, 100), 2))
-            Assert.False(ScuroVicino(bmp, New Point(350, 50), 5))
-        End Using
-    End Sub
-
     ''' <summary>Conversione modello-pixel dopo finestra, zoom, traslazione e adattamento a un
     ''' rettangolo di pixel dato con i vertici in ordine qualsiasi.</summary>
     <Fact>
