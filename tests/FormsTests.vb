@@ -200,7 +200,44 @@ Public Class FormsTests
         Assert.Contains("msg due", conMsg)
         Assert.DoesNotContain("errore uno", senzaErr)
         Assert.Contains("avviso uno", senzaErr)
+        ' L'anello di attività, sotto il tasto Chiudi, lo incornicia: spicchi a sinistra, a destra, sopra e sotto.
+        Dim prt As CtrProgressoTondo = Trova(Of CtrProgressoTondo)(frm, "c_prt")
+        Dim tasto As Rectangle = Trova(Of Control)(frm, "c_ok").Bounds
+        tasto.Offset(-prt.Left, -prt.Top)
+        Dim lati(3) As Integer
+        Using bmp As New Bitmap(prt.Width, prt.Height)
+            prt.DrawToBitmap(bmp, New Rectangle(Point.Empty, prt.Size))
+            For x As Integer = 0 To bmp.Width - 1
+                For y As Integer = 0 To bmp.Height - 1
+                    If tasto.Contains(x, y) OrElse bmp.GetPixel(x, y).ToArgb() = prt.BackColor.ToArgb() Then Continue For
+                    lati(If(x < tasto.Left, 0, If(x >= tasto.Right, 1, If(y < tasto.Top, 2, 3)))) += 1
+                Next
+            Next
+        End Using
+        Assert.All(lati, Sub(n) Assert.True(n > 20, String.Join(" ", lati)))
         frm.Dispose()
+
+        ' ChiudiSeNessunErrore decide sul conto "Errori" della finestra, non su quello del compito:
+        ' un'eccezione o un messaggio di errore la lasciano aperta, un solo avviso la chiude con OK.
+        Dim esegui = Function(fun As FrmMsgEsecuzioneBgt.FunzioneAvvio) As String
+                         Using f As New FrmMsgEsecuzioneBgt()
+                             f.MsgFunzioneAvvio = fun
+                             Dim aperta As String = Nothing
+                             Using tim As System.Windows.Forms.Timer = Sorveglia(Function()
+                                                                                     Dim ok As System.Windows.Forms.Button = Trova(Of System.Windows.Forms.Button)(f, "c_ok")
+                                                                                     If Not ok.Enabled Then Return False
+                                                                                     aperta = Trova(Of System.Windows.Forms.CheckBox)(f, "c_ck_err").Text
+                                                                                     ok.PerformClick()
+                                                                                     Return True
+                                                                                 End Function)
+                                 f.Show(Nothing)
+                             End Using
+                             Return If(aperta, f.DialogResult.ToString())
+                         End Using
+                     End Function
+        Assert.Equal("Errori 1", esegui(Sub(md) Throw New InvalidOperationException("compito fallito")))
+        Assert.Equal("Errori 1", esegui(Sub(md) md.MsgAscoltatore.Messaggio("errore", Msg.TipoMessaggio.Errore)))
+        Assert.Equal("OK", esegui(Sub(md) md.ErrAscoltatore.Errore("solo un avviso", Err.LivelloErrore.Avviso)))
     End Sub
 
     ''' <summary>Ospita il controllo in una finestra, lo avvia con fun e attende la fine.</summary>
