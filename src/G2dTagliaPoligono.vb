@@ -698,6 +698,17 @@ Public NotInheritable Class G2dTagliaPoligono
         'riempio la lista delle intersezioni
         'solo con quelle reali
         For i = 0 To m_lv.Count - 1
+            If IntersezioneVertice0(i) Then
+                ' A vertex whose previous and next vertices lie strictly on the same side of the
+                ' line is only touched, so it is no crossing.
+                Dim dp As Double = m_rtv.ProdVett(m_lv(VerticePrecedente(i)).Vertice - m_rtp) / m_rtv.Modulo
+                Dim ds As Double = m_rtv.ProdVett(m_lv(VerticeSuccessivo(i)).Vertice - m_rtp) / m_rtv.Modulo
+                If Math.Sign(dp) = Math.Sign(ds) AndAlso Math.Min(Math.Abs(dp), Math.Abs(ds)) > m_prec Then
+                    m_lv(i).Intersecato = False
+                    m_lv(i).Intersezione = G2dPunto.Zero
+                    numin -= 1
+                End If
+            End If
             If m_lv(i).Intersecato Then
                 Dim dat As New DatiIntersezione(i, m_lv(i).Intersezione)
                 m_li.Add(dat)
@@ -787,7 +798,8 @@ Public NotInheritable Class G2dTagliaPoligono
 
     ''' <summary>
     ''' A hit is kept only if it has a partner on another side. If it lies on a vertex, the line
-    ''' must also really pass through the polygon there rather than just touch it.
+    ''' must also really pass through the polygon there rather than just touch it. A vertex that
+    ''' is only touched is already dropped by CercaIntersezioni.
     ''' </summary>
     Private Function VerificaIntersezione(ByVal ind As Integer) As Boolean
         'verifica la ind-sima intersezione

@@ -53,7 +53,7 @@ Public Class GeometryTests
         Assert.True(letto = tp)
     End Sub
 
-    ''' <summary>J14: una U oraria tagliata fra i bracci dà tre pezzi; una diagonale per due vertici dà due triangoli; una retta sul lato superiore non taglia.</summary>
+    ''' <summary>J14: una U oraria tagliata fra i bracci dà tre pezzi; una diagonale per due vertici dà due triangoli; una retta sul lato superiore o che tocca solo vertici non taglia.</summary>
     <Fact>
     Public Sub TagliaConcavoEPerVertici()
         Dim tp As New G2dTagliaPoligono()
@@ -69,6 +69,13 @@ Public Class GeometryTests
 
         tp.Taglia(quadrato, New G2dPunto(0, 2), G2dVettore.VersoreIx)
         Assert.Equal(0, tp.NumeroPoligoni)
+
+        ' Un vertice solo toccato contava come attraversamento: y = 0 tocca la W senza tagliarla, y = 2 la taglia in quattro
+        Dim w As G2dPoligono = Poligono(0, 0, 1, 2, 2, 0, 3, 2, 4, 0, 4, 4, 0, 4)
+        tp.Taglia(w, G2dPunto.Zero, G2dVettore.VersoreIx)
+        Assert.Equal(0, tp.NumeroPoligoni)
+        tp.Taglia(w, New G2dPunto(0, 2), G2dVettore.VersoreIx)
+        Assert.Equal({1.0, 1.0, 2.0, 8.0}, Enumerable.Range(0, tp.NumeroPoligoni).Select(Function(i) Math.Round(Math.Abs(Area(tp.Poligono(i))), 9)).OrderBy(Function(a) a).ToArray())
     End Sub
 
     ''' <summary>J15: un poligono concavo di n vertici, in entrambi i versi, dà n - 2 triangoli che ne coprono l'area.</summary>
