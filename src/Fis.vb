@@ -828,9 +828,8 @@ Public Module Fis
 
                 mvt = 0 ' per evitare -0
 
-                ' At rest, friction opposes the acceleration without any test that it is the
-                ' smaller of the two. If |maf| >= |mat|, the sum mat + maf changes sign.
-                ' MotoScorrimentoDati adds that test.
+                ' At rest, a friction at least as large as the driving term keeps the body
+                ' still, as in MotoScorrimentoDati.
                 If (mat < -prec) Then
                     ' verso contrario
                     maf = Math.Abs(s) * Math.Tan(fi)
@@ -844,9 +843,12 @@ Public Module Fis
                         maf = 0
                     End If
                 End If
+                If (Math.Abs(maf) >= Math.Abs(mat)) Then
+                    mat = 0 : maf = 0
+                    Return False
+                End If
             End If
         End If
-        ' Returns True whenever the segment has length, also when the body stays at rest.
         Return True
 
     End Function
@@ -899,8 +901,8 @@ Public Module Fis
         Else
             ' velocità nulla
             mvt = G3dVettore.Zero ' per evitare -0
-            ' At rest the direction comes from mat instead. As in 2D, friction is not compared
-            ' with mat here.
+            ' At rest the direction comes from mat instead, and a friction at least as large
+            ' as mat keeps the body still, as in 2D.
             If (mat.Modulo2 >= prec) Then
                 ' verso contrario
                 maf = mat
@@ -910,8 +912,11 @@ Public Module Fis
                 mat = G3dVettore.Zero ' per evitare -0
                 maf = G3dVettore.Zero
             End If
+            If (maf.Modulo2 >= mat.Modulo2) Then
+                mat = G3dVettore.Zero : maf = G3dVettore.Zero
+                Return False
+            End If
         End If
-        ' Returns True whenever vnp is not zero.
         Return True
 
     End Function
@@ -1602,18 +1607,18 @@ Public Module Fis
         ' possibili punti estremi
         ' rpporto la soluzione al moto uniformemente accelerato
         Dim du As Double
-        ' The sign of the distance comes only from the direction of motion. Whether pi lies
-        ' ahead of p0, or between p0s and p1s, is not checked.
+        ' du is the signed distance of pi from p0 along vf, as in the 3D siblings. Whether pi
+        ' lies between p0s and p1s is not checked.
         If (maxd > 0) Then
             ' moto dell'origine o concorde al sistema di riferimento
-            du = G2d.DistanzaPuntoPunto(p0, pi)
+            du = (pi - p0) * vf
             ' Both roots are returned as computed: negative ones included and, with a negative
             ' net acceleration, t0 later than t1.
             Return MotoUniAcceleratoPosizione(0, mvt, mat + maf, du, t0, t1)
         End If
 
         ' moto contrario rispetto al sistema di riferimento
-        du = -G2d.DistanzaPuntoPunto(p0, pi)
+        du = (pi - p0) * vf
         Return MotoUniAcceleratoPosizione(0, mvt, mat + maf, du, t0, t1)
 
     End Function
@@ -1766,6 +1771,12 @@ Public Module Fis
                         maf = 0
                     End If
                 End If
+                ' At rest, a friction at least as large as the driving term keeps the body
+                ' still, as in MotoRotolamentoDati.
+                If (Math.Abs(maf) >= Math.Abs(mat)) Then
+                    mat = 0 : maf = 0
+                    Return False
+                End If
             End If
         End If
         ' Angular velocity for rolling without slipping, from the speed along the segment. Rb
@@ -1779,7 +1790,6 @@ Public Module Fis
         mat = mat * k
         s = s * k
 
-        ' Returns True whenever the segment has length.
         Return True
 
     End Function
@@ -1835,6 +1845,10 @@ Public Module Fis
                 ' accelerazione nulla
                 mat = G3dVettore.Zero ' per evitare -0
                 maf = G3dVettore.Zero
+            End If
+            If (maf.Modulo2 >= mat.Modulo2) Then
+                mat = G3dVettore.Zero : maf = G3dVettore.Zero
+                Return False
             End If
         End If
         ' Angular velocity from the in-plane speed; Rb must not be zero.
@@ -2390,16 +2404,16 @@ Public Module Fis
         ' possibili punti estremi
         ' rpporto la soluzione al moto uniformemente accelerato
         Dim du As Double
-        ' The sign comes only from the direction of motion. pi is not checked against the
-        ' segment ends or against p0.
+        ' du is the signed distance of pi from p0 along vf. pi is not checked against the
+        ' segment ends.
         If (maxd > 0) Then
             ' moto dell'origine o concorde al sistema di riferimento
-            du = G2d.DistanzaPuntoPunto(p0, pi)
+            du = (pi - p0) * vf
             Return MotoUniAcceleratoPosizione(0, mvt, mat + maf, du, t0, t1)
         End If
 
         ' moto contrario rispetto al sistema di riferimento
-        du = -G2d.DistanzaPuntoPunto(p0, pi)
+        du = (pi - p0) * vf
         Return MotoUniAcceleratoPosizione(0, mvt, mat + maf, du, t0, t1)
 
     End Function

@@ -206,6 +206,27 @@ Public Class GeometryTests
         Assert.Equal(3.0, pu.x, 9)
         Assert.Equal(-2.25, pu.z, 9)
         Assert.Equal(Math.Sqrt(2 * 2.75 / (0.6 * Fis.gn)), tu, 9)
+
+        ' Corpo fermo con attrito prevalente: resta fermo (l'attrito lo spingeva in salita), scorrendo e rotolando, in 2D e 3D
+        Dim g2 As New G2dVettore(0, -Fis.gn), g3 As New G3dVettore(0, 0, -Fis.gn), vn As New G3dVettore(1, 0, 1)
+        vn.Versore()
+        Dim p2 As G2dPunto, v2 As G2dVettore, p3 As G3dPunto, v3 As G3dVettore, w As Double
+        Fis.MotoScorrimento(G2dPunto.Zero, G2dVettore.Zero, 0, g2, G2dPunto.Zero, New G2dPunto(10, -10), 60.0, 0, 0, 0, 1.0, p2, v2, w, 0.00000001)
+        Assert.True(p2 = G2dPunto.Zero AndAlso v2.Modulo = 0)
+        Fis.MotoRotolamento(G2dPunto.Zero, G2dVettore.Zero, g2, G2dPunto.Zero, New G2dPunto(10, -10), 1.5, 1, 1, 0.5, 1.0, p2, v2, w, 0.00000001)
+        Assert.True(p2 = G2dPunto.Zero AndAlso v2.Modulo = 0)
+        Fis.MotoScorrimento(G3dPunto.Zero, G3dVettore.Zero, 0, g3, vn, 60.0, 0, 0, 0, 1.0, p3, v3, w, 0.00000001)
+        Assert.True(p3 = G3dPunto.Zero AndAlso v3.Modulo = 0)
+        Fis.MotoRotolamento(G3dPunto.Zero, G3dVettore.Zero, g3, vn, 1.5, 1, 1, 0.5, 1.0, p3, v3, w, 0.00000001)
+        Assert.True(p3 = G3dPunto.Zero AndAlso v3.Modulo = 0)
+
+        ' Retta dietro il corpo: tempo negativo (la distanza non aveva segno e dava t = +1)
+        Assert.Equal(1, Fis.MotoScorrimentoIntersecaRetta(New G2dPunto(5, 0), New G2dVettore(2, 0), g2, G2dPunto.Zero, New G2dPunto(10, 0),
+                                                          New G2dPunto(3, 0), G2dVettore.VersoreJy, 0, t0, t1))
+        Assert.Equal(-1.0, t0, 9)
+        Assert.Equal(1, Fis.MotoRotolamentoIntersecaRetta(New G2dPunto(5, 0), New G2dVettore(2, 0), g2, G2dPunto.Zero, New G2dPunto(10, 0),
+                                                          New G2dPunto(3, 0), G2dVettore.VersoreJy, 0, 1, 1, 0.5, t0, t1))
+        Assert.Equal(-1.0, t0, 9)
     End Sub
 
     ''' <summary>Sottoclasse come quella di un chiamante, per leggere i risultati Protected del lettore XYZ.</summary>
