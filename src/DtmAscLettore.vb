@@ -254,19 +254,19 @@ Public Class DtmAscLettore
         If bxc = False Then
             'xllcenter
             If Me.CellSize > 0.0R Then
-                ' Shifts by half of NCols times the cell width. For example, NCols 100 and
-                ' CellSize 2 move XllCorner down by 100.
-                Me.XllCorner -= 0.5R * Me.NCols * Me.CellSize
+                ' xllcenter is the centre of the lower-left cell, so the corner is half a cell
+                ' away. For example, CellSize 2 moves XllCorner down by 1.
+                Me.XllCorner -= 0.5R * Me.CellSize
             Else
-                Me.XllCorner -= 0.5R * Me.NCols * Me.Dx
+                Me.XllCorner -= 0.5R * Me.Dx
             End If
         End If
         If byc = False Then
             'yllcenter
             If Me.CellSize > 0.0R Then
-                Me.YllCorner -= 0.5R * Me.NRows * Me.CellSize
+                Me.YllCorner -= 0.5R * Me.CellSize
             Else
-                Me.YllCorner -= 0.5R * Me.NRows * Me.Dy
+                Me.YllCorner -= 0.5R * Me.Dy
             End If
         End If
 
@@ -279,9 +279,9 @@ Public Class DtmAscLettore
         NODATA_value = -9999.0R
 
         ' The NODATA_value line is optional. When it is missing, s still holds the first data row,
-        ' and the loop below uses it before reading any further line. Clearing s after a
-        ' successful parse makes the loop read a fresh line instead. Without that header line,
-        ' -9999 stays as the no-data value.
+        ' and the loop below uses it before reading any further line, also when it is the last
+        ' line of the file. Clearing s after a successful parse makes the loop read a fresh
+        ' line instead. Without that header line, -9999 stays as the no-data value.
         If s.StartsWith("NODATA_value", System.StringComparison.InvariantCultureIgnoreCase) Then
             s = s.Substring(12).Trim()
             If Double.TryParse(s, NODATA_value) = False Then
@@ -303,7 +303,7 @@ Public Class DtmAscLettore
         ReDim PtZ(NRows * NCols - 1)
         Dim i As Integer
         i = 0
-        Do While sr.Peek() <> -1
+        Do While sr.Peek() <> -1 OrElse Not String.IsNullOrEmpty(s)
             'Se alla riga precedente la linea è già stata letta...
             If String.IsNullOrEmpty(s) Then
                 s = sr.ReadLine

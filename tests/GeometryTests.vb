@@ -148,6 +148,9 @@ Public Class GeometryTests
         Public Function ZMin() As Double
             Return ZMinNoNoData(0.001)
         End Function
+        Public Function Angolo() As G2dPunto
+            Return New G2dPunto(XllCorner, YllCorner)
+        End Function
         Protected Overrides Sub ConclusaLettura(rl As Boolean)
             Esito = rl
         End Sub
@@ -164,6 +167,20 @@ Public Class GeometryTests
         Assert.Equal(New G3dPunto(0, 10, 1), l.Punto(0, 0))
         Assert.Equal(New G3dPunto(20, 0, 0.5), l.Punto(1, 2))
         Assert.Equal(0.5, l.ZMin())
+
+        ' xllcenter è il centro della cella in basso a sinistra: l'angolo dista mezza cella, non mezza griglia
+        File.WriteAllText(fn, "ncols 3" & vbLf & "nrows 2" & vbLf & "xllcenter 100" & vbLf & "yllcenter 200" & vbLf &
+                              "cellsize 2" & vbLf & "1 2 3" & vbLf & "4 5 6" & vbLf)
+        Dim c As New LettoreAsc()
+        Assert.True(c.ApriFileAsc(fn))
+        Assert.Equal(New G2dPunto(99, 199), c.Angolo())
+
+        ' Senza riga NODATA una sola riga di dati, l'ultima del file, andava persa
+        File.WriteAllText(fn, "ncols 3" & vbLf & "nrows 1" & vbLf & "xllcorner 0" & vbLf & "yllcorner 0" & vbLf &
+                              "cellsize 10" & vbLf & "1 2 3" & vbLf)
+        Dim u As New LettoreAsc()
+        Assert.True(u.ApriFileAsc(fn))
+        Assert.Equal({1.0, 2.0, 3.0}, Enumerable.Range(0, 3).Select(Function(ic) u.Punto(0, ic).z).ToArray())
 
         File.WriteAllText(fn, "ncols 2" & vbLf & "nrows 1" & vbLf & "xllcorner 0" & vbLf & "yllcorner 0" & vbLf &
                               "cellsize 1" & vbLf & "NODATA_value -1" & vbLf & "1 x" & vbLf)
