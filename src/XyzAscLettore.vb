@@ -106,7 +106,7 @@ Public Class XyzAscLettore
         sln = sr.ReadLine
         If sln Is Nothing Then Return False
         sln = sln.Trim
-        While sln.Length <= 0 OrElse Not Char.IsDigit(sln, 0)
+        While sln.Length <= 0 OrElse Not (Char.IsDigit(sln, 0) OrElse "+-.".IndexOf(sln(0)) >= 0)
             sln = sr.ReadLine
             If sln Is Nothing Then Return False
             sln = sln.Trim

@@ -284,6 +284,13 @@ Public Class GeometryTests
         Assert.False(l.Quota(1, 2, z))
         Assert.Equal(1.0, l.QuotaMin)
 
+        ' Una prima riga con coordinata negativa era scartata come intestazione
+        File.WriteAllText(fn, "-5,0,1" & vbLf & "5,0,2" & vbLf)
+        Dim m As New LettoreXyz()
+        Assert.True(m.ApriFileXyz(fn))
+        Assert.Equal({-5.0, 5.0}, m.Griglia()(0))
+        Assert.Equal(1.0, m.QuotaMin)
+
         File.WriteAllText(fn, "0 0" & vbLf & "1 1" & vbLf)
         Assert.False(New LettoreXyz().ApriFileXyz(fn))
         File.Delete(fn)
