@@ -53,7 +53,7 @@ Public Class GeometryTests
         Assert.True(letto = tp)
     End Sub
 
-    ''' <summary>J14: una U oraria tagliata fra i bracci dà tre pezzi; una diagonale per due vertici dà due triangoli; una retta sul lato superiore non taglia.</summary>
+    ''' <summary>J14: una U oraria tagliata fra i bracci dà tre pezzi; una diagonale per due vertici dà due triangoli; una retta sul lato superiore o che tocca solo vertici non taglia.</summary>
     <Fact>
     Public Sub TagliaConcavoEPerVertici()
         Dim tp As New G2dTagliaPoligono()
@@ -69,6 +69,13 @@ Public Class GeometryTests
 
         tp.Taglia(quadrato, New G2dPunto(0, 2), G2dVettore.VersoreIx)
         Assert.Equal(0, tp.NumeroPoligoni)
+
+        ' Un vertice solo toccato contava come attraversamento: y = 0 tocca la W senza tagliarla, y = 2 la taglia in quattro
+        Dim w As G2dPoligono = Poligono(0, 0, 1, 2, 2, 0, 3, 2, 4, 0, 4, 4, 0, 4)
+        tp.Taglia(w, G2dPunto.Zero, G2dVettore.VersoreIx)
+        Assert.Equal(0, tp.NumeroPoligoni)
+        tp.Taglia(w, New G2dPunto(0, 2), G2dVettore.VersoreIx)
+        Assert.Equal({1.0, 1.0, 2.0, 8.0}, Enumerable.Range(0, tp.NumeroPoligoni).Select(Function(i) Math.Round(Math.Abs(Area(tp.Poligono(i))), 9)).OrderBy(Function(a) a).ToArray())
     End Sub
 
     ''' <summary>J15: un poligono concavo di n vertici, in entrambi i versi, dà n - 2 triangoli che ne coprono l'area.</summary>
@@ -141,6 +148,9 @@ Public Class GeometryTests
         Public Function ZMin() As Double
             Return ZMinNoNoData(0.001)
         End Function
+        Public Function Angolo() As G2dPunto
+            Return New G2dPunto(XllCorner, YllCorner)
+        End Function
         Protected Overrides Sub ConclusaLettura(rl As Boolean)
             Esito = rl
         End Sub
@@ -157,6 +167,20 @@ Public Class GeometryTests
         Assert.Equal(New G3dPunto(0, 10, 1), l.Punto(0, 0))
         Assert.Equal(New G3dPunto(20, 0, 0.5), l.Punto(1, 2))
         Assert.Equal(0.5, l.ZMin())
+
+        ' xllcenter è il centro della cella in basso a sinistra: l'angolo dista mezza cella, non mezza griglia
+        File.WriteAllText(fn, "ncols 3" & vbLf & "nrows 2" & vbLf & "xllcenter 100" & vbLf & "yllcenter 200" & vbLf &
+                              "cellsize 2" & vbLf & "1 2 3" & vbLf & "4 5 6" & vbLf)
+        Dim c As New LettoreAsc()
+        Assert.True(c.ApriFileAsc(fn))
+        Assert.Equal(New G2dPunto(99, 199), c.Angolo())
+
+        ' Senza riga NODATA una sola riga di dati, l'ultima del file, andava persa
+        File.WriteAllText(fn, "ncols 3" & vbLf & "nrows 1" & vbLf & "xllcorner 0" & vbLf & "yllcorner 0" & vbLf &
+                              "cellsize 10" & vbLf & "1 2 3" & vbLf)
+        Dim u As New LettoreAsc()
+        Assert.True(u.ApriFileAsc(fn))
+        Assert.Equal({1.0, 2.0, 3.0}, Enumerable.Range(0, 3).Select(Function(ic) u.Punto(0, ic).z).ToArray())
 
         File.WriteAllText(fn, "ncols 2" & vbLf & "nrows 1" & vbLf & "xllcorner 0" & vbLf & "yllcorner 0" & vbLf &
                               "cellsize 1" & vbLf & "NODATA_value -1" & vbLf & "1 x" & vbLf)
@@ -199,6 +223,27 @@ Public Class GeometryTests
         Assert.Equal(3.0, pu.x, 9)
         Assert.Equal(-2.25, pu.z, 9)
         Assert.Equal(Math.Sqrt(2 * 2.75 / (0.6 * Fis.gn)), tu, 9)
+
+        ' Corpo fermo con attrito prevalente: resta fermo (l'attrito lo spingeva in salita), scorrendo e rotolando, in 2D e 3D
+        Dim g2 As New G2dVettore(0, -Fis.gn), g3 As New G3dVettore(0, 0, -Fis.gn), vn As New G3dVettore(1, 0, 1)
+        vn.Versore()
+        Dim p2 As G2dPunto, v2 As G2dVettore, p3 As G3dPunto, v3 As G3dVettore, w As Double
+        Fis.MotoScorrimento(G2dPunto.Zero, G2dVettore.Zero, 0, g2, G2dPunto.Zero, New G2dPunto(10, -10), 60.0, 0, 0, 0, 1.0, p2, v2, w, 0.00000001)
+        Assert.True(p2 = G2dPunto.Zero AndAlso v2.Modulo = 0)
+        Fis.MotoRotolamento(G2dPunto.Zero, G2dVettore.Zero, g2, G2dPunto.Zero, New G2dPunto(10, -10), 1.5, 1, 1, 0.5, 1.0, p2, v2, w, 0.00000001)
+        Assert.True(p2 = G2dPunto.Zero AndAlso v2.Modulo = 0)
+        Fis.MotoScorrimento(G3dPunto.Zero, G3dVettore.Zero, 0, g3, vn, 60.0, 0, 0, 0, 1.0, p3, v3, w, 0.00000001)
+        Assert.True(p3 = G3dPunto.Zero AndAlso v3.Modulo = 0)
+        Fis.MotoRotolamento(G3dPunto.Zero, G3dVettore.Zero, g3, vn, 1.5, 1, 1, 0.5, 1.0, p3, v3, w, 0.00000001)
+        Assert.True(p3 = G3dPunto.Zero AndAlso v3.Modulo = 0)
+
+        ' Retta dietro il corpo: tempo negativo (la distanza non aveva segno e dava t = +1)
+        Assert.Equal(1, Fis.MotoScorrimentoIntersecaRetta(New G2dPunto(5, 0), New G2dVettore(2, 0), g2, G2dPunto.Zero, New G2dPunto(10, 0),
+                                                          New G2dPunto(3, 0), G2dVettore.VersoreJy, 0, t0, t1))
+        Assert.Equal(-1.0, t0, 9)
+        Assert.Equal(1, Fis.MotoRotolamentoIntersecaRetta(New G2dPunto(5, 0), New G2dVettore(2, 0), g2, G2dPunto.Zero, New G2dPunto(10, 0),
+                                                          New G2dPunto(3, 0), G2dVettore.VersoreJy, 0, 1, 1, 0.5, t0, t1))
+        Assert.Equal(-1.0, t0, 9)
     End Sub
 
     ''' <summary>Sottoclasse come quella di un chiamante, per leggere i risultati Protected del lettore XYZ.</summary>
@@ -238,6 +283,13 @@ Public Class GeometryTests
         Assert.Equal(4.0, z)
         Assert.False(l.Quota(1, 2, z))
         Assert.Equal(1.0, l.QuotaMin)
+
+        ' Una prima riga con coordinata negativa era scartata come intestazione
+        File.WriteAllText(fn, "-5,0,1" & vbLf & "5,0,2" & vbLf)
+        Dim m As New LettoreXyz()
+        Assert.True(m.ApriFileXyz(fn))
+        Assert.Equal({-5.0, 5.0}, m.Griglia()(0))
+        Assert.Equal(1.0, m.QuotaMin)
 
         File.WriteAllText(fn, "0 0" & vbLf & "1 1" & vbLf)
         Assert.False(New LettoreXyz().ApriFileXyz(fn))
