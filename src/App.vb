@@ -100,8 +100,11 @@ Public Module App
     Public Sub RelGeneraHtml(ByVal rel As RelRelazione, ByVal apri As Boolean)
         Dim fn As String = IO.Path.Combine(IO.Path.GetTempPath(), "MideVanRelazione.html")
         IO.File.WriteAllText(fn, MideVan.Rel.GeneraHtml(rel), New Text.UTF8Encoding(False))
-        If apri AndAlso Environment.OSVersion.Platform = PlatformID.Win32NT Then Diagnostics.Process.Start(fn)
-        If apri AndAlso Environment.OSVersion.Platform <> PlatformID.Win32NT Then Diagnostics.Process.Start("xdg-open", """" & fn & """")
+        If apri AndAlso Environment.OSVersion.Platform = PlatformID.Win32NT Then
+            Diagnostics.Process.Start(fn)
+        ElseIf apri Then
+            Diagnostics.Process.Start("xdg-open", """" & fn & """")
+        End If
     End Sub
     '
     ''' <summary>

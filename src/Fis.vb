@@ -1609,16 +1609,9 @@ Public Module Fis
         Dim du As Double
         ' du is the signed distance of pi from p0 along vf, as in the 3D siblings. Whether pi
         ' lies between p0s and p1s is not checked.
-        If (maxd > 0) Then
-            ' moto dell'origine o concorde al sistema di riferimento
-            du = (pi - p0) * vf
-            ' Both roots are returned as computed: negative ones included and, with a negative
-            ' net acceleration, t0 later than t1.
-            Return MotoUniAcceleratoPosizione(0, mvt, mat + maf, du, t0, t1)
-        End If
-
-        ' moto contrario rispetto al sistema di riferimento
         du = (pi - p0) * vf
+        ' Both roots are returned as computed: negative ones included and, with a negative
+        ' net acceleration, t0 later than t1.
         Return MotoUniAcceleratoPosizione(0, mvt, mat + maf, du, t0, t1)
 
     End Function
@@ -2406,13 +2399,6 @@ Public Module Fis
         Dim du As Double
         ' du is the signed distance of pi from p0 along vf. pi is not checked against the
         ' segment ends.
-        If (maxd > 0) Then
-            ' moto dell'origine o concorde al sistema di riferimento
-            du = (pi - p0) * vf
-            Return MotoUniAcceleratoPosizione(0, mvt, mat + maf, du, t0, t1)
-        End If
-
-        ' moto contrario rispetto al sistema di riferimento
         du = (pi - p0) * vf
         Return MotoUniAcceleratoPosizione(0, mvt, mat + maf, du, t0, t1)
 
