@@ -254,7 +254,6 @@ Public Module StatDisegnoCad
                 End If
                 ' Each sample adds 1/n, so before scaling the shares of all dots sum to 1.
                 pal(pal.Count - 1).Y += (1 / si.CampioneOrdinato.Count) * opz.CoefValoriY / opz.CoefValoriX
-                maxy = Math.Max(maxy, pal(pal.Count - 1).Y)
             Next
             ' Scales the summed shares by distinct dots per unit of range, so that one dot
             ' stands for an average slot of (Massimo - Minimo) / count. For example, 5 dots
@@ -263,6 +262,7 @@ Public Module StatDisegnoCad
             For i = 0 To pal.Count - 1
                 pal(i).Y = pal(i).Y * fest
                 pal(i).LarghezzaAreaSottesaY = opz.CoefValoriX / fest
+                maxy = Math.Max(maxy, pal(i).Y)
             Next
         End If
         'xk,05

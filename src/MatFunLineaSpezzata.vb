@@ -1289,7 +1289,9 @@ Public NotInheritable Class MatFunLineaSpezzata
                     Return ip0 - 1
                 End If
             Else
-                If m_p(ip0).Ele1 <= x AndAlso m_p(ip0 + 1).Ele1 >= x Then
+                ' A segment ending at x is taken only when the next point does not share x;
+                ' otherwise the search gives the last of the equal points.
+                If m_p(ip0).Ele1 <= x AndAlso m_p(ip0 + 1).Ele1 >= x AndAlso (ip0 + 2 = m_p.Count OrElse m_p(ip0 + 2).Ele1 <> x) Then
                     Return ip0
                 End If
             End If
@@ -1310,16 +1312,15 @@ Public NotInheritable Class MatFunLineaSpezzata
         Else
             '' direzione decrescente
             If ip0 = 0 Then
-                ' No segment ends at the first point, so the one that starts there is tried
+                ' No segment ends at the first point, so the forward search from it runs
                 ' instead.
-                If m_p(ip0).Ele1 <= x AndAlso m_p(ip0 + 1).Ele1 >= x Then
-                    Return ip0
-                End If
+                Return TrovaIntervalloDaX(x, 0, True)
             Else
                 ' Searching backward, ip0 is the end of the candidate segment, so segment
-                ' ip0-1 is tried first.
+                ' ip0-1 is tried first. Where the next point shares x, the forward search from
+                ' ip0 gives the last of the equal points.
                 If m_p(ip0 - 1).Ele1 <= x AndAlso m_p(ip0).Ele1 >= x Then
-                    Return ip0 - 1
+                    Return If(ip0 + 1 < m_p.Count AndAlso m_p(ip0 + 1).Ele1 = x, TrovaIntervalloDaX(x, ip0, True), ip0 - 1)
                 End If
             End If
             ' The search covers only 0..ip0, so x is expected at or before m_p(ip0).Ele1.

@@ -147,6 +147,12 @@ Public Class CadTests
         For Each s As String In {String.Format("{0:N4}", 0.0375), String.Format("{0:N1}", 13.3), String.Format("{0:N1}", 66.7)}
             Assert.Contains(s, rs.Testi())
         Next
+
+        ' Con i marcatori la cima del grafico e' il pallino piu' alto scalato, 8/9 * 2/4 (era 8/9)
+        Dim rd As New Registro()
+        opz = New StatDisegnoCad.OpzioniGrafico() : opz.NumeroDecimaliY = 4
+        StatDisegnoCad.DisegnaValoriCaratteristici(Indici(1, 1, 1, 1, 1, 1, 1, 1, 5), Nothing, New StatDistribuzioneNormale(13 / 9, 1.257), 0.5, 13 / 9, 3.0, rd, opz)
+        Assert.Contains(String.Format("{0:N4}", 4 / 9), rd.Testi())
     End Sub
 
     ''' <summary>J13: istogramma delle frequenze relative, una barra e un testo per classe; un campione

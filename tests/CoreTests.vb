@@ -100,6 +100,16 @@ Public Class CoreTests
         Dim v As New MatFunLineaSpezzata()
         v.PuntoAggiungi(0, 0) : v.PuntoAggiungi(5, 10) : v.PuntoAggiungi(5, 20) : v.PuntoAggiungi(10, 20)
         Assert.Equal(20.0, v.Valore(5.0))
+        ' The same from a start point: the segment ending at 5 was taken directly.
+        Assert.Equal(20.0, v.Valore(5.0, 0, True))
+        Assert.Equal(20.0, v.Valore(5.0, 1, False))
+        Assert.Equal(20.0, v.Valore(5.0, 0, False))
+        Dim pv As MatFunLineaSpezzata.Posizione = v.PosizioneDaX(4.0)
+        Assert.True(v.AggiornaPosizioneDaX(pv, 1.0))
+        Assert.Equal(20.0, pv.Y)
+        pv = v.PosizioneDaX(7.0)
+        Assert.True(v.AggiornaPosizioneDaX(pv, -2.0))
+        Assert.Equal(20.0, pv.Y)
         v.PuntoAggiungi(12, 20) : v.PuntoAggiungi(14, 20)
         Assert.Equal(20.0, v.Valore(5.0))
         Dim w As New MatFunLineaSpezzata()
@@ -111,6 +121,7 @@ Public Class CoreTests
         Dim t As New MatFunLineaSpezzata()
         t.PuntoAggiungi(0, 0) : t.PuntoAggiungi(1, 0) : t.PuntoAggiungi(2, 0) : t.PuntoAggiungi(5, 1) : t.PuntoAggiungi(5, 2) : t.PuntoAggiungi(5, 3)
         Assert.Equal(3.0, t.Valore(5.0))
+        Assert.Equal(3.0, t.Valore(5.0, 3, False))
 
         ' CalcolaX(y) gave NaN past Parallelo ends instead of prolonging them.
         Dim par As New MatFunLineaSpezzata()
