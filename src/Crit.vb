@@ -128,29 +128,33 @@ Public Module Crit
 
         ' apre file in lettura in modalità non esclusiva
         Dim fsi As FileStream = New FileStream(nfin, FileMode.Open, FileAccess.Read)
-        ' apre file in scrittura
-        Dim fso As FileStream = New FileStream(nfout, FileMode.OpenOrCreate, FileAccess.Write)
-        fso.SetLength(0)
+        Dim fso As FileStream = Nothing
+        Try
+            ' apre file in scrittura
+            fso = New FileStream(nfout, FileMode.OpenOrCreate, FileAccess.Write)
+            fso.SetLength(0)
 
-        Dim ict As ICryptoTransform = CreaEncr(ch)
-        Dim cs As CryptoStream = New CryptoStream(fso, ict, CryptoStreamMode.Write)
+            Dim ict As ICryptoTransform = CreaEncr(ch)
+            Dim cs As CryptoStream = New CryptoStream(fso, ict, CryptoStreamMode.Write)
 
-        Dim bt(4096) As Byte
-        Dim nb As Integer
+            Dim bt(4096) As Byte
+            Dim nb As Integer
 
-        Dim i64 As Int64 = 0
-        Dim flen As Int64 = fsi.Length
-        While i64 < flen
-            ' legge dati da file
-            nb = fsi.Read(bt, 0, 4096)
-            ' cifra dati e scrive
-            cs.Write(bt, 0, nb)
-            i64 += nb
-        End While
-        cs.FlushFinalBlock()
-        cs.Close()
-        fsi.Close()
-        fso.Close()
+            Dim i64 As Int64 = 0
+            Dim flen As Int64 = fsi.Length
+            While i64 < flen
+                ' legge dati da file
+                nb = fsi.Read(bt, 0, 4096)
+                ' cifra dati e scrive
+                cs.Write(bt, 0, nb)
+                i64 += nb
+            End While
+            cs.FlushFinalBlock()
+            cs.Close()
+        Finally
+            fsi.Close()
+            If fso IsNot Nothing Then fso.Close()
+        End Try
 
     End Sub
 
@@ -158,29 +162,33 @@ Public Module Crit
     Public Sub DecodificaFile(nfin As String, nfout As String, ch As String)
 
         Dim fsi As FileStream = New FileStream(nfin, FileMode.Open, FileAccess.Read)
-        Dim fso As FileStream = New FileStream(nfout, FileMode.OpenOrCreate, FileAccess.Write)
-        fso.SetLength(0)
+        Dim fso As FileStream = Nothing
+        Try
+            fso = New FileStream(nfout, FileMode.OpenOrCreate, FileAccess.Write)
+            fso.SetLength(0)
 
-        Dim ict As ICryptoTransform = CreaDecr(ch)
-        Dim cs As CryptoStream = New CryptoStream(fsi, ict, CryptoStreamMode.Read)
+            Dim ict As ICryptoTransform = CreaDecr(ch)
+            Dim cs As CryptoStream = New CryptoStream(fsi, ict, CryptoStreamMode.Read)
 
-        Dim bt(4096) As Byte
-        Dim nb As Integer
+            Dim bt(4096) As Byte
+            Dim nb As Integer
 
-        Dim i64 As Int64 = 0
-        Dim flen As Int64 = fsi.Length
-        While i64 < flen
-            ' legge e decifra dati da file
-            nb = cs.Read(bt, 0, 4096)
-            ' fine dei dati decifrati
-            If nb <= 0 Then Exit While
-            ' scrive su file
-            fso.Write(bt, 0, nb)
-            i64 += nb
-        End While
-        cs.Close()
-        fsi.Close()
-        fso.Close()
+            Dim i64 As Int64 = 0
+            Dim flen As Int64 = fsi.Length
+            While i64 < flen
+                ' legge e decifra dati da file
+                nb = cs.Read(bt, 0, 4096)
+                ' fine dei dati decifrati
+                If nb <= 0 Then Exit While
+                ' scrive su file
+                fso.Write(bt, 0, nb)
+                i64 += nb
+            End While
+            cs.Close()
+        Finally
+            fsi.Close()
+            If fso IsNot Nothing Then fso.Close()
+        End Try
 
     End Sub
 
