@@ -168,7 +168,11 @@ Public MustInherit Class CtlElemento
                     m_ns = Xml.XmlConvert.ToInt32(rdr.Value)
                 Case "ds"
                     m_ds = Xml.XmlConvert.ToDateTime(rdr.Value, Xml.XmlDateTimeSerializationMode.Utc)
-                    m_ds = m_ds.ToLocalTime()
+                    If (m_ds = Date.MinValue) Then
+                        m_ds = Date.MinValue
+                    Else
+                        m_ds = m_ds.ToLocalTime()
+                    End If
             End Select
         End While
         rdr.Skip()
