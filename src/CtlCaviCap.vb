@@ -558,7 +558,7 @@ Partial Public NotInheritable Class CtlCaviCap _
 	 ''</Summary>
 	 Public Overloads Shared Operator =(ByVal a As CtlCaviCap, ByVal b As CtlCaviCap) As Boolean
 		  If (DirectCast(a, Object) Is Nothing) Then
-				Return False
+				Return (DirectCast(b, Object) Is Nothing)
 		  End If
 		  ' Comparison is by content through Equals, not by reference.
 		  Return a.Equals(b)
