@@ -440,7 +440,7 @@ Public NotInheritable Class CtlPuntazzePali
   End Function
 
   Public Overloads Shared Operator =(ByVal a As CtlPuntazzePali, ByVal b As CtlPuntazzePali) As Boolean
-    If a Is Nothing Then Return False
+    If a Is Nothing Then Return b Is Nothing
     Return a.Equals(b)
   End Operator
 
