@@ -375,9 +375,9 @@ Public NotInheritable Class CtlTubiElicaPali
 
     End Function
     Public Shared Operator =(ByVal a As CtlTubiElicaPali, ByVal b As CtlTubiElicaPali) As Boolean
-        ' When a is Nothing the result is False even if b is Nothing too, so Nothing = Nothing is
-        ' False and Nothing <> Nothing is True.
-        If a Is Nothing Then Return False
+        ' When a is Nothing the result is True only if b is Nothing too, so Nothing = Nothing is
+        ' True and Nothing <> Nothing is False.
+        If a Is Nothing Then Return b Is Nothing
         Return a.Equals(CType(b, Object))
     End Operator
     Public Shared Operator <>(ByVal a As CtlTubiElicaPali, ByVal b As CtlTubiElicaPali) As Boolean
