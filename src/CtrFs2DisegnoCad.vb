@@ -508,48 +508,51 @@ Public Class CtrFs2DisegnoCad
     Private Sub c_car_cof_MouseClick(sender As Object, e As MouseEventArgs) Handles c_car_cof.MouseClick
         If m_eventoff Then Exit Sub
         If m_fdc Is Nothing Then Exit Sub
-        Dim f As New FrmColore
-        f.ColColore = m_fdc.AzioniColoreForze
-        If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-            ' Compared with ToArgb because Color equality also looks at the colour's name. A named
-            ' colour and the same ARGB value built by FromArgb count as equal here, so picking the
-            ' same shade raises no event.
-            If m_fdc.AzioniColoreForze.ToArgb <> f.ColColore.ToArgb Then
-                m_fdc.AzioniColoreForze = f.ColColore
-                ' The swatch is repainted here because no refresh follows a user edit. Without
-                ' this line the panel would keep showing the old colour.
-                c_car_cof.BackColor = f.ColColore
-                SegnalaDatoCambiato()
+        Using f As New FrmColore
+            f.ColColore = m_fdc.AzioniColoreForze
+            If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                ' Compared with ToArgb because Color equality also looks at the colour's name. A named
+                ' colour and the same ARGB value built by FromArgb count as equal here, so picking the
+                ' same shade raises no event.
+                If m_fdc.AzioniColoreForze.ToArgb <> f.ColColore.ToArgb Then
+                    m_fdc.AzioniColoreForze = f.ColColore
+                    ' The swatch is repainted here because no refresh follows a user edit. Without
+                    ' this line the panel would keep showing the old colour.
+                    c_car_cof.BackColor = f.ColColore
+                    SegnalaDatoCambiato()
+                End If
             End If
-        End If
+        End Using
     End Sub
 
     Private Sub c_car_coc_MouseClick(sender As Object, e As MouseEventArgs) Handles c_car_coc.MouseClick
         If m_eventoff Then Exit Sub
         If m_fdc Is Nothing Then Exit Sub
-        Dim f As New FrmColore
-        f.ColColore = m_fdc.AzioniColoreCoppie
-        If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-            If m_fdc.AzioniColoreCoppie.ToArgb <> f.ColColore.ToArgb Then
-                m_fdc.AzioniColoreCoppie = f.ColColore
-                c_car_coc.BackColor = f.ColColore
-                SegnalaDatoCambiato()
+        Using f As New FrmColore
+            f.ColColore = m_fdc.AzioniColoreCoppie
+            If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                If m_fdc.AzioniColoreCoppie.ToArgb <> f.ColColore.ToArgb Then
+                    m_fdc.AzioniColoreCoppie = f.ColColore
+                    c_car_coc.BackColor = f.ColColore
+                    SegnalaDatoCambiato()
+                End If
             End If
-        End If
+        End Using
     End Sub
 
     Private Sub c_car_cod_MouseClick(sender As Object, e As MouseEventArgs) Handles c_car_cod.MouseClick
         If m_eventoff Then Exit Sub
         If m_fdc Is Nothing Then Exit Sub
-        Dim f As New FrmColore
-        f.ColColore = m_fdc.AzioniColoreDistribuiti
-        If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-            If m_fdc.AzioniColoreDistribuiti.ToArgb <> f.ColColore.ToArgb Then
-                m_fdc.AzioniColoreDistribuiti = f.ColColore
-                c_car_cod.BackColor = f.ColColore
-                SegnalaDatoCambiato()
+        Using f As New FrmColore
+            f.ColColore = m_fdc.AzioniColoreDistribuiti
+            If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                If m_fdc.AzioniColoreDistribuiti.ToArgb <> f.ColColore.ToArgb Then
+                    m_fdc.AzioniColoreDistribuiti = f.ColColore
+                    c_car_cod.BackColor = f.ColColore
+                    SegnalaDatoCambiato()
+                End If
             End If
-        End If
+        End Using
     End Sub
 
     Private Sub c_car_tal_ISNumTextChanging(sender As Object, e As CtrNumero.ISNumTextChangingEventArgs) Handles c_car_tal.ISNumTextChanging
@@ -570,43 +573,46 @@ Public Class CtrFs2DisegnoCad
     Private Sub c_car_tct_MouseClick(sender As Object, e As MouseEventArgs) Handles c_car_tct.MouseClick
         If m_eventoff Then Exit Sub
         If m_fdc Is Nothing Then Exit Sub
-        Dim f As New FrmColore
-        f.ColColore = m_fdc.AzioniTestoColore
-        If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-            If m_fdc.AzioniTestoColore.ToArgb <> f.ColColore.ToArgb Then
-                m_fdc.AzioniTestoColore = f.ColColore
-                c_car_tct.BackColor = f.ColColore
-                SegnalaDatoCambiato()
+        Using f As New FrmColore
+            f.ColColore = m_fdc.AzioniTestoColore
+            If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                If m_fdc.AzioniTestoColore.ToArgb <> f.ColColore.ToArgb Then
+                    m_fdc.AzioniTestoColore = f.ColColore
+                    c_car_tct.BackColor = f.ColColore
+                    SegnalaDatoCambiato()
+                End If
             End If
-        End If
+        End Using
     End Sub
 
     Private Sub c_car_tcs_MouseClick(sender As Object, e As MouseEventArgs) Handles c_car_tcs.MouseClick
         If m_eventoff Then Exit Sub
         If m_fdc Is Nothing Then Exit Sub
-        Dim f As New FrmColore
-        f.ColColore = m_fdc.AzioniTestoColoreSfondo
-        If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-            If m_fdc.AzioniTestoColoreSfondo.ToArgb <> f.ColColore.ToArgb Then
-                m_fdc.AzioniTestoColoreSfondo = f.ColColore
-                c_car_tcs.BackColor = f.ColColore
-                SegnalaDatoCambiato()
+        Using f As New FrmColore
+            f.ColColore = m_fdc.AzioniTestoColoreSfondo
+            If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                If m_fdc.AzioniTestoColoreSfondo.ToArgb <> f.ColColore.ToArgb Then
+                    m_fdc.AzioniTestoColoreSfondo = f.ColColore
+                    c_car_tcs.BackColor = f.ColColore
+                    SegnalaDatoCambiato()
+                End If
             End If
-        End If
+        End Using
     End Sub
 
     Private Sub c_car_tcb_MouseClick(sender As Object, e As MouseEventArgs) Handles c_car_tcb.MouseClick
         If m_eventoff Then Exit Sub
         If m_fdc Is Nothing Then Exit Sub
-        Dim f As New FrmColore
-        f.ColColore = m_fdc.AzioniTestoColoreBordo
-        If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-            If m_fdc.AzioniTestoColoreBordo.ToArgb <> f.ColColore.ToArgb Then
-                m_fdc.AzioniTestoColoreBordo = f.ColColore
-                c_car_tcb.BackColor = f.ColColore
-                SegnalaDatoCambiato()
+        Using f As New FrmColore
+            f.ColColore = m_fdc.AzioniTestoColoreBordo
+            If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                If m_fdc.AzioniTestoColoreBordo.ToArgb <> f.ColColore.ToArgb Then
+                    m_fdc.AzioniTestoColoreBordo = f.ColColore
+                    c_car_tcb.BackColor = f.ColColore
+                    SegnalaDatoCambiato()
+                End If
             End If
-        End If
+        End Using
     End Sub
 
     Private Sub c_sol_trs_ISNumTextChanging(sender As Object, e As CtrNumero.ISNumTextChangingEventArgs) Handles c_sol_trs.ISNumTextChanging
@@ -627,85 +633,91 @@ Public Class CtrFs2DisegnoCad
     Private Sub c_sol_lbe_MouseClick(sender As Object, e As MouseEventArgs) Handles c_sol_lbe.MouseClick
         If m_eventoff Then Exit Sub
         If m_fdc Is Nothing Then Exit Sub
-        Dim f As New FrmColore
-        f.ColColore = m_fdc.SollecitazioniColoreTratti
-        If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-            If m_fdc.SollecitazioniColoreTratti.ToArgb <> f.ColColore.ToArgb Then
-                m_fdc.SollecitazioniColoreTratti = f.ColColore
-                c_sol_lbe.BackColor = f.ColColore
-                SegnalaDatoCambiato()
+        Using f As New FrmColore
+            f.ColColore = m_fdc.SollecitazioniColoreTratti
+            If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                If m_fdc.SollecitazioniColoreTratti.ToArgb <> f.ColColore.ToArgb Then
+                    m_fdc.SollecitazioniColoreTratti = f.ColColore
+                    c_sol_lbe.BackColor = f.ColColore
+                    SegnalaDatoCambiato()
+                End If
             End If
-        End If
+        End Using
     End Sub
 
     Private Sub c_sol_sfe_MouseClick(sender As Object, e As MouseEventArgs) Handles c_sol_sfe.MouseClick
         If m_eventoff Then Exit Sub
         If m_fdc Is Nothing Then Exit Sub
-        Dim f As New FrmColore
-        f.ColColore = m_fdc.SollecitazioniColoreSfondo
-        If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-            If m_fdc.SollecitazioniColoreSfondo.ToArgb <> f.ColColore.ToArgb Then
-                m_fdc.SollecitazioniColoreSfondo = f.ColColore
-                c_sol_sfe.BackColor = f.ColColore
-                SegnalaDatoCambiato()
+        Using f As New FrmColore
+            f.ColColore = m_fdc.SollecitazioniColoreSfondo
+            If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                If m_fdc.SollecitazioniColoreSfondo.ToArgb <> f.ColColore.ToArgb Then
+                    m_fdc.SollecitazioniColoreSfondo = f.ColColore
+                    c_sol_sfe.BackColor = f.ColColore
+                    SegnalaDatoCambiato()
+                End If
             End If
-        End If
+        End Using
     End Sub
 
     Private Sub c_sol_con_MouseClick(sender As Object, e As MouseEventArgs) Handles c_sol_con.MouseClick
         If m_eventoff Then Exit Sub
         If m_fdc Is Nothing Then Exit Sub
-        Dim f As New FrmColore
-        f.ColColore = m_fdc.SollecitazioniColoreN
-        If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-            If m_fdc.SollecitazioniColoreN.ToArgb <> f.ColColore.ToArgb Then
-                m_fdc.SollecitazioniColoreN = f.ColColore
-                c_sol_con.BackColor = f.ColColore
-                SegnalaDatoCambiato()
+        Using f As New FrmColore
+            f.ColColore = m_fdc.SollecitazioniColoreN
+            If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                If m_fdc.SollecitazioniColoreN.ToArgb <> f.ColColore.ToArgb Then
+                    m_fdc.SollecitazioniColoreN = f.ColColore
+                    c_sol_con.BackColor = f.ColColore
+                    SegnalaDatoCambiato()
+                End If
             End If
-        End If
+        End Using
     End Sub
 
     Private Sub c_sol_cot_MouseClick(sender As Object, e As MouseEventArgs) Handles c_sol_cot.MouseClick
         If m_eventoff Then Exit Sub
         If m_fdc Is Nothing Then Exit Sub
-        Dim f As New FrmColore
-        f.ColColore = m_fdc.SollecitazioniColoreT
-        If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-            If m_fdc.SollecitazioniColoreT.ToArgb <> f.ColColore.ToArgb Then
-                m_fdc.SollecitazioniColoreT = f.ColColore
-                c_sol_cot.BackColor = f.ColColore
-                SegnalaDatoCambiato()
+        Using f As New FrmColore
+            f.ColColore = m_fdc.SollecitazioniColoreT
+            If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                If m_fdc.SollecitazioniColoreT.ToArgb <> f.ColColore.ToArgb Then
+                    m_fdc.SollecitazioniColoreT = f.ColColore
+                    c_sol_cot.BackColor = f.ColColore
+                    SegnalaDatoCambiato()
+                End If
             End If
-        End If
+        End Using
     End Sub
 
     Private Sub c_sol_com_MouseClick(sender As Object, e As MouseEventArgs) Handles c_sol_com.MouseClick
         If m_eventoff Then Exit Sub
         If m_fdc Is Nothing Then Exit Sub
-        Dim f As New FrmColore
-        f.ColColore = m_fdc.SollecitazioniColoreM
-        If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-            If m_fdc.SollecitazioniColoreM.ToArgb <> f.ColColore.ToArgb Then
-                m_fdc.SollecitazioniColoreM = f.ColColore
-                c_sol_com.BackColor = f.ColColore
-                SegnalaDatoCambiato()
+        Using f As New FrmColore
+            f.ColColore = m_fdc.SollecitazioniColoreM
+            If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                If m_fdc.SollecitazioniColoreM.ToArgb <> f.ColColore.ToArgb Then
+                    m_fdc.SollecitazioniColoreM = f.ColColore
+                    c_sol_com.BackColor = f.ColColore
+                    SegnalaDatoCambiato()
+                End If
             End If
-        End If
+        End Using
     End Sub
 
     Private Sub c_sol_def_MouseClick(sender As Object, e As MouseEventArgs) Handles c_sol_def.MouseClick
         If m_eventoff Then Exit Sub
         If m_fdc Is Nothing Then Exit Sub
-        Dim f As New FrmColore
-        f.ColColore = m_fdc.SollecitazioniColoreDefo
-        If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-            If m_fdc.SollecitazioniColoreDefo.ToArgb <> f.ColColore.ToArgb Then
-                m_fdc.SollecitazioniColoreDefo = f.ColColore
-                c_sol_def.BackColor = f.ColColore
-                SegnalaDatoCambiato()
+        Using f As New FrmColore
+            f.ColColore = m_fdc.SollecitazioniColoreDefo
+            If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                If m_fdc.SollecitazioniColoreDefo.ToArgb <> f.ColColore.ToArgb Then
+                    m_fdc.SollecitazioniColoreDefo = f.ColColore
+                    c_sol_def.BackColor = f.ColColore
+                    SegnalaDatoCambiato()
+                End If
             End If
-        End If
+        End Using
     End Sub
 
     Private Sub c_sol_tal_ISNumTextChanging(sender As Object, e As CtrNumero.ISNumTextChangingEventArgs) Handles c_sol_tal.ISNumTextChanging
@@ -726,43 +738,46 @@ Public Class CtrFs2DisegnoCad
     Private Sub c_sol_tct_MouseClick(sender As Object, e As MouseEventArgs) Handles c_sol_tct.MouseClick
         If m_eventoff Then Exit Sub
         If m_fdc Is Nothing Then Exit Sub
-        Dim f As New FrmColore
-        f.ColColore = m_fdc.SollecitazioniTestoColore
-        If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-            If m_fdc.SollecitazioniTestoColore.ToArgb <> f.ColColore.ToArgb Then
-                m_fdc.SollecitazioniTestoColore = f.ColColore
-                c_sol_tct.BackColor = f.ColColore
-                SegnalaDatoCambiato()
+        Using f As New FrmColore
+            f.ColColore = m_fdc.SollecitazioniTestoColore
+            If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                If m_fdc.SollecitazioniTestoColore.ToArgb <> f.ColColore.ToArgb Then
+                    m_fdc.SollecitazioniTestoColore = f.ColColore
+                    c_sol_tct.BackColor = f.ColColore
+                    SegnalaDatoCambiato()
+                End If
             End If
-        End If
+        End Using
     End Sub
 
     Private Sub c_sol_tcs_MouseClick(sender As Object, e As MouseEventArgs) Handles c_sol_tcs.MouseClick
         If m_eventoff Then Exit Sub
         If m_fdc Is Nothing Then Exit Sub
-        Dim f As New FrmColore
-        f.ColColore = m_fdc.SollecitazioniTestoColoreSfondo
-        If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-            If m_fdc.SollecitazioniTestoColoreSfondo.ToArgb <> f.ColColore.ToArgb Then
-                m_fdc.SollecitazioniTestoColoreSfondo = f.ColColore
-                c_sol_tcs.BackColor = f.ColColore
-                SegnalaDatoCambiato()
+        Using f As New FrmColore
+            f.ColColore = m_fdc.SollecitazioniTestoColoreSfondo
+            If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                If m_fdc.SollecitazioniTestoColoreSfondo.ToArgb <> f.ColColore.ToArgb Then
+                    m_fdc.SollecitazioniTestoColoreSfondo = f.ColColore
+                    c_sol_tcs.BackColor = f.ColColore
+                    SegnalaDatoCambiato()
+                End If
             End If
-        End If
+        End Using
     End Sub
 
     Private Sub c_sol_tcb_MouseClick(sender As Object, e As MouseEventArgs) Handles c_sol_tcb.MouseClick
         If m_eventoff Then Exit Sub
         If m_fdc Is Nothing Then Exit Sub
-        Dim f As New FrmColore
-        f.ColColore = m_fdc.SollecitazioniTestoColoreBordo
-        If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-            If m_fdc.SollecitazioniTestoColoreBordo.ToArgb <> f.ColColore.ToArgb Then
-                m_fdc.SollecitazioniTestoColoreBordo = f.ColColore
-                c_sol_tcb.BackColor = f.ColColore
-                SegnalaDatoCambiato()
+        Using f As New FrmColore
+            f.ColColore = m_fdc.SollecitazioniTestoColoreBordo
+            If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                If m_fdc.SollecitazioniTestoColoreBordo.ToArgb <> f.ColColore.ToArgb Then
+                    m_fdc.SollecitazioniTestoColoreBordo = f.ColColore
+                    c_sol_tcb.BackColor = f.ColColore
+                    SegnalaDatoCambiato()
+                End If
             End If
-        End If
+        End Using
     End Sub
 
     Private Sub c_rev_trs_ISNumTextChanging(sender As Object, e As CtrNumero.ISNumTextChangingEventArgs) Handles c_rev_trs.ISNumTextChanging
@@ -783,29 +798,31 @@ Public Class CtrFs2DisegnoCad
     Private Sub c_rev_cof_MouseClick(sender As Object, e As MouseEventArgs) Handles c_rev_cof.MouseClick
         If m_eventoff Then Exit Sub
         If m_fdc Is Nothing Then Exit Sub
-        Dim f As New FrmColore
-        f.ColColore = m_fdc.ReazioniColoreForze
-        If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-            If m_fdc.ReazioniColoreForze.ToArgb <> f.ColColore.ToArgb Then
-                m_fdc.ReazioniColoreForze = f.ColColore
-                c_rev_cof.BackColor = f.ColColore
-                SegnalaDatoCambiato()
+        Using f As New FrmColore
+            f.ColColore = m_fdc.ReazioniColoreForze
+            If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                If m_fdc.ReazioniColoreForze.ToArgb <> f.ColColore.ToArgb Then
+                    m_fdc.ReazioniColoreForze = f.ColColore
+                    c_rev_cof.BackColor = f.ColColore
+                    SegnalaDatoCambiato()
+                End If
             End If
-        End If
+        End Using
     End Sub
 
     Private Sub c_rev_coc_MouseClick(sender As Object, e As MouseEventArgs) Handles c_rev_coc.MouseClick
         If m_eventoff Then Exit Sub
         If m_fdc Is Nothing Then Exit Sub
-        Dim f As New FrmColore
-        f.ColColore = m_fdc.ReazioniColoreCoppie
-        If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-            If m_fdc.ReazioniColoreCoppie.ToArgb <> f.ColColore.ToArgb Then
-                m_fdc.ReazioniColoreCoppie = f.ColColore
-                c_rev_coc.BackColor = f.ColColore
-                SegnalaDatoCambiato()
+        Using f As New FrmColore
+            f.ColColore = m_fdc.ReazioniColoreCoppie
+            If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                If m_fdc.ReazioniColoreCoppie.ToArgb <> f.ColColore.ToArgb Then
+                    m_fdc.ReazioniColoreCoppie = f.ColColore
+                    c_rev_coc.BackColor = f.ColColore
+                    SegnalaDatoCambiato()
+                End If
             End If
-        End If
+        End Using
     End Sub
 
     Private Sub c_rev_tal_ISNumTextChanging(sender As Object, e As CtrNumero.ISNumTextChangingEventArgs) Handles c_rev_tal.ISNumTextChanging
@@ -826,43 +843,46 @@ Public Class CtrFs2DisegnoCad
     Private Sub c_rev_tct_MouseClick(sender As Object, e As MouseEventArgs) Handles c_rev_tct.MouseClick
         If m_eventoff Then Exit Sub
         If m_fdc Is Nothing Then Exit Sub
-        Dim f As New FrmColore
-        f.ColColore = m_fdc.ReazioniTestoColore
-        If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-            If m_fdc.ReazioniTestoColore.ToArgb <> f.ColColore.ToArgb Then
-                m_fdc.ReazioniTestoColore = f.ColColore
-                c_rev_tct.BackColor = f.ColColore
-                SegnalaDatoCambiato()
+        Using f As New FrmColore
+            f.ColColore = m_fdc.ReazioniTestoColore
+            If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                If m_fdc.ReazioniTestoColore.ToArgb <> f.ColColore.ToArgb Then
+                    m_fdc.ReazioniTestoColore = f.ColColore
+                    c_rev_tct.BackColor = f.ColColore
+                    SegnalaDatoCambiato()
+                End If
             End If
-        End If
+        End Using
     End Sub
 
     Private Sub c_rev_tcs_MouseClick(sender As Object, e As MouseEventArgs) Handles c_rev_tcs.MouseClick
         If m_eventoff Then Exit Sub
         If m_fdc Is Nothing Then Exit Sub
-        Dim f As New FrmColore
-        f.ColColore = m_fdc.ReazioniTestoColoreSfondo
-        If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-            If m_fdc.ReazioniTestoColoreSfondo.ToArgb <> f.ColColore.ToArgb Then
-                m_fdc.ReazioniTestoColoreSfondo = f.ColColore
-                c_rev_tcs.BackColor = f.ColColore
-                SegnalaDatoCambiato()
+        Using f As New FrmColore
+            f.ColColore = m_fdc.ReazioniTestoColoreSfondo
+            If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                If m_fdc.ReazioniTestoColoreSfondo.ToArgb <> f.ColColore.ToArgb Then
+                    m_fdc.ReazioniTestoColoreSfondo = f.ColColore
+                    c_rev_tcs.BackColor = f.ColColore
+                    SegnalaDatoCambiato()
+                End If
             End If
-        End If
+        End Using
     End Sub
 
     Private Sub c_rev_tcb_MouseClick(sender As Object, e As MouseEventArgs) Handles c_rev_tcb.MouseClick
         If m_eventoff Then Exit Sub
         If m_fdc Is Nothing Then Exit Sub
-        Dim f As New FrmColore
-        f.ColColore = m_fdc.ReazioniTestoColoreBordo
-        If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-            If m_fdc.ReazioniTestoColoreBordo.ToArgb <> f.ColColore.ToArgb Then
-                m_fdc.ReazioniTestoColoreBordo = f.ColColore
-                c_rev_tcb.BackColor = f.ColColore
-                SegnalaDatoCambiato()
+        Using f As New FrmColore
+            f.ColColore = m_fdc.ReazioniTestoColoreBordo
+            If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                If m_fdc.ReazioniTestoColoreBordo.ToArgb <> f.ColColore.ToArgb Then
+                    m_fdc.ReazioniTestoColoreBordo = f.ColColore
+                    c_rev_tcb.BackColor = f.ColColore
+                    SegnalaDatoCambiato()
+                End If
             End If
-        End If
+        End Using
     End Sub
 
     ''' <summary>
