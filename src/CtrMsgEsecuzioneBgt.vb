@@ -485,9 +485,10 @@ Public Class CtrMsgEsecuzioneBgt
             c_prt.ProPasso += 1
             ' Sets the same guard as VisualizzaMessaggi, so progress reports dispatched by this
             ' pump are queued, not displayed here.
+            Dim bpc_prec As Boolean = m_bpc
             m_bpc = True
             Application.DoEvents()
-            m_bpc = False
+            m_bpc = bpc_prec
         End If
     End Sub
     Private m_bpc As Boolean
