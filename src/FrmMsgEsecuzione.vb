@@ -148,7 +148,16 @@ Public Class FrmMsgEsecuzione
             ' c_tim_es is a UI timer. It only ticks while the listener calls below pump messages
             ' through DoEvents, because the task holds the UI thread the whole time.
             Me.c_tim_es.Enabled = True
-            Me.m_del_fun(Me)
+            Try
+                Me.m_del_fun(Me)
+            Catch ex As Exception
+                ' A task that ends with an exception is reported as an error and leaves the window
+                ' open so the user can read it and close it.
+                Me.c_tim_es.Enabled = False
+                Me.ErrAscoltatore.Errore(ex.Message, Err.LivelloErrore.Errore)
+                Me.c_ok.Enabled = True
+                Return
+            End Try
             Me.c_tim_es.Enabled = False
         Else
             ' With no task there is nothing to show. DialogResult is not set to OK here, so the
