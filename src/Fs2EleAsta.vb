@@ -107,7 +107,7 @@
    End Function
 
    Public Shared Operator =(ByVal a As Fs2EleAsta, ByVal b As Fs2EleAsta) As Boolean
-      If a Is Nothing Then Return False
+      If a Is Nothing Then Return b Is Nothing
       Return a.Equals(b)
    End Operator
    Public Shared Operator <>(ByVal a As Fs2EleAsta, ByVal b As Fs2EleAsta) As Boolean
