@@ -277,7 +277,7 @@ Option Strict On
       Return True
    End Function
    Public Shared Operator =(ByVal a As Fs2EleAstaBase, ByVal b As Fs2EleAstaBase) As Boolean
-      If a Is Nothing Then Return False
+      If a Is Nothing Then Return b Is Nothing
       Return a.Equals(b)
    End Operator
    Public Shared Operator <>(ByVal a As Fs2EleAstaBase, ByVal b As Fs2EleAstaBase) As Boolean
