@@ -429,7 +429,7 @@
 	End Function
 
 	Public Shared Operator =(ByVal a As Fs2Nodo, ByVal b As Fs2Nodo) As Boolean
-		If a Is Nothing Then Return False
+		If a Is Nothing Then Return b Is Nothing
 		Return a.Equals(b)
 	End Operator
 
@@ -630,7 +630,7 @@
 		End Function
 
 		Public Shared Operator =(ByVal a As ForzeNodali, ByVal b As ForzeNodali) As Boolean
-			If a Is Nothing Then Return False
+			If a Is Nothing Then Return b Is Nothing
 			Return a.Equals(b)
 		End Operator
 
