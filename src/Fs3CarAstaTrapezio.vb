@@ -60,9 +60,9 @@ Public NotInheritable Class Fs3CarAstaTrapezio
         Return True
     End Function
     Public Shared Operator =(ByVal a As Fs3CarAstaTrapezio, ByVal b As Fs3CarAstaTrapezio) As Boolean
-        ' A Nothing left operand always yields False, even when the right one is also Nothing.
+        ' A Nothing left operand is equal only to a Nothing right operand.
         If a Is Nothing Then
-            Return False
+            Return b Is Nothing
         Else
             Return a.Equals(b)
         End If
