@@ -349,9 +349,9 @@
     End Function
 
     Public Shared Operator =(ByVal a As Fs3EleAstaBase, ByVal b As Fs3EleAstaBase) As Boolean
-        ' A Nothing left operand always gives False, even when b is also Nothing, so Nothing <>
-        ' Nothing is True.
-        If a Is Nothing Then Return False
+        ' A Nothing left operand is equal only to a Nothing right operand, so Nothing = Nothing
+        ' is True.
+        If a Is Nothing Then Return b Is Nothing
         Return a.Equals(b)
     End Operator
     Public Shared Operator <>(ByVal a As Fs3EleAstaBase, ByVal b As Fs3EleAstaBase) As Boolean
