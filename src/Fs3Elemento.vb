@@ -225,9 +225,8 @@ Public MustInherit Class Fs3Elemento
   End Function
 
   Public Overloads Shared Operator =(a As Fs3Elemento, b As Fs3Elemento) As Boolean
-    ' A Nothing left operand always gives False, even when b is Nothing, so <> returns True for
-    ' two Nothing values.
-    If a Is Nothing Then : Return False : End If
+    ' A Nothing left operand equals only a Nothing right operand.
+    If a Is Nothing Then : Return b Is Nothing : End If
     Return a.Equals(b)
   End Operator
   Public Overloads Shared Operator <>(a As Fs3Elemento, b As Fs3Elemento) As Boolean
