@@ -226,6 +226,7 @@
       FemCreaMatrici(m)
     End If
     If modgdl OrElse modrig Then
+      If Not modgdl Then FemCreaMatrici(m)
       FemRiempiMatrici(m)
     End If
     If modgdl OrElse modrig OrElse modced Then
