@@ -116,7 +116,7 @@ Public NotInheritable Class MatCasualeGaussiano
     ' Each pair of uniform draws yields two independent normal values. The first call returns n2
     ' and keeps n1, and the next call returns n1 without drawing.
     If Not m_m2_valesi
-      Dim v1 As Double = m_rnd.NextDouble()
+      Dim v1 As Double = 1.0# - m_rnd.NextDouble()
       Dim v2 As Double = m_rnd.NextDouble()
       Dim r As Double = Math.Sqrt(-2.0# * Math.Log(v1))
       Dim theta As Double = 2 * Math.PI * v2
