@@ -387,7 +387,7 @@ Friend Module MatFunz
                 fc = fa
             End If
             ' tol1 is never below 0.5*tol, because the first term is not negative.
-            tol1 = 2.0 * Double.Epsilon * Math.Abs(b) + 0.5 * tol
+            tol1 = 2.0 * 2.2204460492503131E-16 * Math.Abs(b) + 0.5 * tol
             xm = 0.5 * (c - b)
             ' xm is half the signed distance from b to c. The search stops when the bracket is
             ' within tol1 or when b hits an exact zero.
