@@ -555,7 +555,10 @@ Public NotInheritable Class MatVettore
   ''' <param name="v">Tabella da cui copiare</param>
   ''' <remarks></remarks>
   Public Sub New(ByVal v As MatVettore)
-    Me.New(v, 0, v.Numero)
+    Me.New(v.Numero)
+    For i = 0 To v.Numero - 1
+      Elemento(i) = v(i)
+    Next
   End Sub
 
   Public Sub Imposta(ByVal n As Integer)
