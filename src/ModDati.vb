@@ -230,7 +230,7 @@ Public MustInherit Class ModDati
         Return True
     End Function
     Public Shared Operator =(ByVal a As ModDati, ByVal b As ModDati) As Boolean
-        If a Is Nothing Then Return False
+        If a Is Nothing Then Return b Is Nothing
         Return a.Equals(b)
     End Operator
     Public Shared Operator <>(ByVal a As ModDati, ByVal b As ModDati) As Boolean
