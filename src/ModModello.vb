@@ -198,13 +198,19 @@ Public MustInherit Class ModModello
     End Function
     Public Sub ImmagineModello(ByVal nomefile As String, ByVal formato As Imaging.ImageFormat, ByVal ind As Model.IndicazioniDisegno)
         Dim ir As Image = ImmagineModello(ind)
-        ir.Save(nomefile, formato)
-        ir.Dispose()
+        Try
+            ir.Save(nomefile, formato)
+        Finally
+            ir.Dispose()
+        End Try
     End Sub
     Public Sub ImmagineModello(ByVal nomefile As String, ByVal formato As Imaging.ImageFormat, ByVal ind As Model.IndicazioniDisegno, ByVal npixmax As Integer)
         Dim ir As Image = ImmagineModello(ind, npixmax)
-        ir.Save(nomefile, formato)
-        ir.Dispose()
+        Try
+            ir.Save(nomefile, formato)
+        Finally
+            ir.Dispose()
+        End Try
     End Sub
 
     Public Function CreaRelazione(ByVal ind As Model.IndicazioniRelazione) As RelRelazione
@@ -290,7 +296,7 @@ Public MustInherit Class ModModello
         Return True
     End Function
     Public Shared Operator =(ByVal a As ModModello, ByVal b As ModModello) As Boolean
-        If a Is Nothing Then Return False
+        If a Is Nothing Then Return b Is Nothing
         Return a.Equals(b)
     End Operator
     Public Shared Operator <>(ByVal a As ModModello, ByVal b As ModModello) As Boolean
