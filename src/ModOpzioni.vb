@@ -209,7 +209,7 @@ Public MustInherit Class ModOpzioni
         Return True
     End Function
     Public Shared Operator =(ByVal a As ModOpzioni, ByVal b As ModOpzioni) As Boolean
-        If a Is Nothing Then Return False
+        If a Is Nothing Then Return b Is Nothing
         Return a.Equals(b)
     End Operator
     Public Shared Operator <>(ByVal a As ModOpzioni, ByVal b As ModOpzioni) As Boolean
