@@ -164,7 +164,7 @@ Public MustInherit Class ModRisultati
         Return True
     End Function
     Public Shared Operator =(ByVal a As ModRisultati, ByVal b As ModRisultati) As Boolean
-        If a Is Nothing Then Return False
+        If a Is Nothing Then Return b Is Nothing
         Return a.Equals(b)
     End Operator
     Public Shared Operator <>(ByVal a As ModRisultati, ByVal b As ModRisultati) As Boolean
