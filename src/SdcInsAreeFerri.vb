@@ -326,8 +326,8 @@ Imports System.Xml
 	''' <returns></returns>
 	''' <remarks></remarks>
 	Public Shared Operator =(ByVal a As SdcInsAreeFerri, ByVal b As SdcInsAreeFerri) As Boolean
-		' A Nothing left operand gives False even when b is Nothing too.
-		If a Is Nothing Then Return False
+		' A Nothing left operand gives True only when b is Nothing too.
+		If a Is Nothing Then Return b Is Nothing
 
 		Return a.Equals(b)
 	End Operator
@@ -384,12 +384,11 @@ Imports System.Xml
 		Dim depth As Integer = rdr.Depth
 		rdr.Read()
 
-		' An element with no content returns here before the clear, so the current contents are
-		' left as they are.
-		If rdr.Depth <= depth Then Return
-
-		' Cleared only once child content is known to exist.
+		' Cleared first, so an element with no content leaves the set empty.
 		Buffer.Numero = 0
+
+		' An element with no content returns here after the clear.
+		If rdr.Depth <= depth Then Return
 
 		Dim i As Integer
 		For i = 0 To n - 1
