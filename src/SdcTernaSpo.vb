@@ -13,8 +13,8 @@ Public NotInheritable Class SdcTernaSpo
 
 #Region "Campi"
     ''' <summary>
-    ''' Nulla hands this one instance to every caller. It has public setters and Azzera, so a change
-    ''' made through any reference is seen by every later user of Nulla.
+    ''' Nulla hands a copy of this instance to each caller, so a change made through a returned
+    ''' reference is not seen by later users of Nulla.
     ''' </summary>
     Private Shared m_ter_nulla As New SdcTernaSpo(0.0R, 0.0R, 0.0R)
     Private m_U As Double
@@ -34,7 +34,7 @@ Public NotInheritable Class SdcTernaSpo
     ''' <summary> Terna nulla Statica </summary>
     Public Shared ReadOnly Property Nulla() As SdcTernaSpo
         Get
-            Return m_ter_nulla
+            Return m_ter_nulla.Clone()
         End Get
     End Property
 
@@ -165,9 +165,9 @@ Public NotInheritable Class SdcTernaSpo
     End Function
     ''' <summary> overload operatore di confronto</summary>
     Public Shared Operator =(ByVal a As SdcTernaSpo, ByVal b As SdcTernaSpo) As Boolean
-        ' A Nothing left operand gives False even when b is also Nothing, so Nothing <> Nothing is
+        ' A Nothing left operand equals only a Nothing right operand, so Nothing = Nothing is
         ' True.
-        If a Is Nothing Then Return False
+        If a Is Nothing Then Return b Is Nothing
         Return a.Equals(b)
     End Operator
     ''' <summary> overload operatore di confronto</summary>
