@@ -15,7 +15,7 @@ Public NotInheritable Class SezMatBarreSLU
 
     Public Sub New()
         m_no = "FeB 44k"
-        m_eps0 = 0.0018601941747572815
+        m_eps0 = 3826 / 2060000.0
         m_sig0 = 3826
         m_eps1 = 0.01
         m_sig1 = 3826
