@@ -124,12 +124,12 @@ Public Class SezRisVerMNTA
 
     'Operatore uguaglianza e disuguaglianza
     Public Shared Operator =(ByVal a As SezRisVerMNTA, ByVal b As SezRisVerMNTA) As Boolean
-        'If a is a nothing returns false
-        If a Is Nothing Then Return False
+        'If a is a nothing returns true only when b is nothing too
+        If a Is Nothing Then Return b Is Nothing
         Return a.Equals(b)
     End Operator
     Public Shared Operator <>(ByVal a As SezRisVerMNTA, ByVal b As SezRisVerMNTA) As Boolean
-        ' Defined as the negation of =, so it returns True whenever a is Nothing.
+        ' Defined as the negation of =, so it returns True when exactly one of a and b is Nothing.
         Return Not (a = b)
     End Operator
 
