@@ -185,9 +185,8 @@ Public NotInheritable Class StatDistribuzioneNormale : Implements IStatDistribuz
     End Function
 
     Public Shared Operator =(ByVal a As StatDistribuzioneNormale, ByVal b As StatDistribuzioneNormale) As Boolean
-        ' A Nothing left operand gives False even when the right one is Nothing, so Nothing <>
-        ' Nothing is True.
-        If a Is Nothing Then Return False
+        ' A Nothing left operand equals only a Nothing right operand.
+        If a Is Nothing Then Return b Is Nothing
         Return a.Equals(b)
     End Operator
 
@@ -417,8 +416,8 @@ Public NotInheritable Class StatDistribuzioneLogNormale : Implements IStatDistri
     End Function
 
     Public Shared Operator =(ByVal a As StatDistribuzioneLogNormale, ByVal b As StatDistribuzioneLogNormale) As Boolean
-        ' A Nothing left operand gives False even when the right one is Nothing.
-        If a Is Nothing Then Return False
+        ' A Nothing left operand equals only a Nothing right operand.
+        If a Is Nothing Then Return b Is Nothing
         Return a.Equals(b)
     End Operator
 
@@ -704,8 +703,8 @@ Public NotInheritable Class StatDistribuzioneStudentT : Implements IStatDistribu
     End Function
 
     Public Shared Operator =(ByVal a As StatDistribuzioneStudentT, ByVal b As StatDistribuzioneStudentT) As Boolean
-        ' A Nothing left operand gives False even when the right one is Nothing.
-        If a Is Nothing Then Return False
+        ' A Nothing left operand equals only a Nothing right operand.
+        If a Is Nothing Then Return b Is Nothing
         Return a.Equals(b)
     End Operator
 
