@@ -138,7 +138,7 @@ Public NotInheritable Class Fs2Solutore
         If modgdl = True Then Me.FemNumerazioneNodi(m)
 
         ' Creazione delle matrici del sistema di equazioni ...
-        If modgdl = True Then Me.FemCreaMatrici(m)
+        If modgdl = True OrElse modrig = True Then Me.FemCreaMatrici(m)
 
         ' Riempimento delle matrici del sistema di equazioni ...
         If modgdl = True OrElse modrig = True Then Me.FemRiempiMatrici(m)
