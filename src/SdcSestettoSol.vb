@@ -37,12 +37,12 @@ Imports System.Xml
 	End Sub
 
 	''' <summary>
-	''' Every read of Nullo returns this one shared instance, so a change made to it through any
-	''' caller is seen by all later callers.
+	''' Every read of Nullo returns a copy of this shared instance, so a change made to it through
+	''' a caller is not seen by later callers.
 	''' </summary>
 	Public Shared ReadOnly Property Nullo As SdcSestettoSol
 		Get
-			Return m_ses_nullo
+			Return m_ses_nullo.Clone()
 		End Get
 	End Property
 

@@ -13,8 +13,8 @@ Public NotInheritable Class SdcSestettoSpo
 
 #Region "Sestetto spostamenti nullo"
     ''' <summary>
-    ''' Every read of Nullo returns this same instance. Its setters and Azzera are public, so a
-    ''' change made through it is seen by every later caller.
+    ''' Every read of Nullo returns a copy of this instance, so a change made through a returned
+    ''' reference is not seen by later callers.
     ''' </summary>
     Private Shared m_ses_nullo As New SdcSestettoSpo(0.0R, 0.0R, 0.0R, _
                                                      0.0R, 0.0R, 0.0R)
@@ -24,7 +24,7 @@ Public NotInheritable Class SdcSestettoSpo
     ''' </summary>
     Public Shared ReadOnly Property Nullo() As SdcSestettoSpo
         Get
-            Return m_ses_nullo
+            Return m_ses_nullo.Clone()
         End Get
     End Property
 #End Region
@@ -579,8 +579,8 @@ Public NotInheritable Class SdcTernaSol
 
 #Region "terna nulla e metodi shared"
     ''' <summary>
-    ''' Every read of Nulla returns this same instance. Somma, Azzera and the setters change it for
-    ''' every later caller.
+    ''' Every read of Nulla returns a copy of this instance, so Somma, Azzera and the setters on a
+    ''' returned reference do not change it for later callers.
     ''' </summary>
     Private Shared m_ter_nulla As New SdcTernaSol(0.0R, 0.0R, 0.0R)
 
@@ -589,7 +589,7 @@ Public NotInheritable Class SdcTernaSol
     ''' </summary>
     Public Shared ReadOnly Property Nulla() As SdcTernaSol
         Get
-            Return m_ter_nulla
+            Return m_ter_nulla.Clone()
         End Get
     End Property
 
