@@ -128,9 +128,9 @@ Public MustInherit Class CtlElemento
     End Function
     '
     Public Overloads Shared Operator =(ByVal a As CtlElemento, ByVal b As CtlElemento) As Boolean
-        ' A Nothing left operand always gives False, even when b is also Nothing, so Nothing <>
-        ' Nothing is True.
-        If (a Is Nothing = True) Then Return False
+        ' A Nothing left operand equals only a Nothing right operand, so Nothing <> Nothing is
+        ' False.
+        If (a Is Nothing = True) Then Return (b Is Nothing)
         Return a.Equals(b)
     End Operator
     '
@@ -300,7 +300,7 @@ Public MustInherit Class CtlCatalogo
     End Function
     '
     Public Overloads Shared Operator =(ByVal a As CtlCatalogo, ByVal b As CtlCatalogo) As Boolean
-        If (a Is Nothing = True) Then Return False
+        If (a Is Nothing = True) Then Return (b Is Nothing)
         Return a.Equals(b)
     End Operator
     '

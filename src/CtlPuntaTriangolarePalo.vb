@@ -256,10 +256,9 @@ Public NotInheritable Class CtlPuntaTriangolarePalo
   ''' <returns></returns>
   ''' <remarks></remarks>
   Public Shared Operator =(ByVal a As CtlPuntaTriangolarePalo, ByVal b As CtlPuntaTriangolarePalo) As Boolean
-    ' A Nothing left operand gives False even when the right one is also Nothing. So Nothing =
-    ' Nothing is False and Nothing <> Nothing is True; test for a missing instance with Is
-    ' Nothing.
-    If (a Is Nothing) Then Return False
+    ' A Nothing left operand equals only a Nothing right operand, so Nothing = Nothing is True
+    ' and Nothing <> Nothing is False.
+    If (a Is Nothing) Then Return (b Is Nothing)
 
     ' Return true if the fields match:
     Return a.Equals(b)

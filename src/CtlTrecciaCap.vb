@@ -90,11 +90,11 @@ Public NotInheritable Class CtlTrecciaCap
   End Function
 
   ''' <summary>
-  ''' A Nothing left operand gives False even when b is also Nothing, so Nothing &lt;&gt; Nothing
-  ''' is True.
+  ''' A Nothing left operand equals only a Nothing right operand, so Nothing &lt;&gt; Nothing
+  ''' is False.
   ''' </summary>
   Public Shared Operator =(ByVal a As CtlTrecciaCap, ByVal b As CtlTrecciaCap) As Boolean
-    If (a Is Nothing) Then Return False
+    If (a Is Nothing) Then Return (b Is Nothing)
     Return a.Equals(b)
   End Operator
 

@@ -416,9 +416,8 @@ Public NotInheritable Class CtlTuboConElicaPalo
   ''' <returns></returns>
   ''' <remarks></remarks>
   Public Shared Operator =(ByVal a As CtlTuboConElicaPalo, ByVal b As CtlTuboConElicaPalo) As Boolean
-    ' A Nothing left operand gives False even when the right one is also Nothing. Use Is Nothing
-    ' to test for a missing instance.
-    If (a Is Nothing) Then Return False
+    ' A Nothing left operand equals only a Nothing right operand.
+    If (a Is Nothing) Then Return (b Is Nothing)
 
     ' Return true if the fields match:
     Return a.Equals(b)
@@ -432,7 +431,7 @@ Public NotInheritable Class CtlTuboConElicaPalo
   ''' <returns></returns>
   ''' <remarks></remarks>
   Public Shared Operator <>(ByVal a As CtlTuboConElicaPalo, ByVal b As CtlTuboConElicaPalo) As Boolean
-    ' This is the negation of =, so Nothing <> Nothing is True.
+    ' This is the negation of =, so Nothing <> Nothing is False.
     Return Not (a = b)
   End Operator
 

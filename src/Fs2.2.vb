@@ -85,10 +85,10 @@ Public NotInheritable Class Fs2CarAstaTrapezioXLoc
 
     Public Shared Operator =(ByVal a As Fs2CarAstaTrapezioXLoc, _
                              ByVal b As Fs2CarAstaTrapezioXLoc) As Boolean
-        ' A Nothing left operand gives False even when b is also Nothing, so <> returns True for
+        ' A Nothing left operand equals only a Nothing right operand, so <> returns False for
         ' two Nothing values.
         If (a Is Nothing) Then
-            Return False
+            Return (b Is Nothing)
         End If
         Return a.Equals(b)
     End Operator
@@ -243,10 +243,10 @@ Public NotInheritable Class Fs2CarAstaTrapezioYLoc
 
     Public Shared Operator =(ByVal a As Fs2CarAstaTrapezioYLoc, _
                              ByVal b As Fs2CarAstaTrapezioYLoc) As Boolean
-        ' A Nothing left operand gives False even against Nothing, so <> returns True for two
-        ' Nothing values.
+        ' A Nothing left operand equals only a Nothing right operand, so <> returns False for
+        ' two Nothing values.
         If (a Is Nothing) Then
-            Return False
+            Return (b Is Nothing)
         End If
         Return a.Equals(b)
     End Operator

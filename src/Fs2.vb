@@ -117,11 +117,11 @@ Public Module Fs2
             Return True
         End Function
         ''' <summary>
-        ''' A Nothing left operand always compares unequal, even to Nothing, so Nothing = Nothing is
-        ''' False and &lt;&gt; is True.
+        ''' A Nothing left operand equals only a Nothing right operand, so Nothing = Nothing is
+        ''' True and &lt;&gt; is False.
         ''' </summary>
         Public Overloads Shared Operator =(ByVal a As DatiGdl, ByVal b As DatiGdl) As Boolean
-            If CObj(a) Is Nothing Then Return False
+            If CObj(a) Is Nothing Then Return CObj(b) Is Nothing
             Return a.Equals(b)
         End Operator
         Public Overloads Shared Operator <>(ByVal a As DatiGdl, ByVal b As DatiGdl) As Boolean
@@ -233,7 +233,7 @@ Public Module Fs2
             Return True
         End Function
         Public Overloads Shared Operator =(ByVal a As IndiciNodiElemento, ByVal b As IndiciNodiElemento) As Boolean
-            If CObj(a) Is Nothing Then Return False
+            If CObj(a) Is Nothing Then Return CObj(b) Is Nothing
             Return a.Equals(b)
         End Operator
         Public Overloads Shared Operator <>(ByVal a As IndiciNodiElemento, ByVal b As IndiciNodiElemento) As Boolean

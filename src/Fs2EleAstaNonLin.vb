@@ -216,7 +216,7 @@ Public Class Fs2EleAstaNonLin
         Return True
     End Function
     Public Overloads Shared Operator =(ByVal a As Fs2EleAstaNonLin, ByVal b As Fs2EleAstaNonLin) As Boolean
-        If a Is Nothing Then Return False
+        If a Is Nothing Then Return b Is Nothing
         Return a.Equals(b)
     End Operator
     Public Overloads Shared Operator <>(ByVal a As Fs2EleAstaNonLin, ByVal b As Fs2EleAstaNonLin) As Boolean

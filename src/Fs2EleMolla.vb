@@ -114,7 +114,7 @@ Public NotInheritable Class Fs2EleMolla
         Return TypeOf obj Is Fs2EleMolla
     End Function
     Public Overloads Shared Operator =(ByVal a As Fs2EleMolla, ByVal b As Fs2EleMolla) As Boolean
-        If a Is Nothing Then Return False
+        If a Is Nothing Then Return b Is Nothing
         Return a.Equals(b)
     End Operator
     Public Overloads Shared Operator <>(ByVal a As Fs2EleMolla, ByVal b As Fs2EleMolla) As Boolean

@@ -161,7 +161,7 @@ Public Class Fs2EleMollaBase
         Return True
     End Function
     Public Overloads Shared Operator =(ByVal a As Fs2EleMollaBase, ByVal b As Fs2EleMollaBase) As Boolean
-        If a Is Nothing Then Return False
+        If a Is Nothing Then Return b Is Nothing
         Return a.Equals(b)
     End Operator
     Public Overloads Shared Operator <>(ByVal a As Fs2EleMollaBase, ByVal b As Fs2EleMollaBase) As Boolean

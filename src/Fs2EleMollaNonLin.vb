@@ -496,10 +496,10 @@ Public NotInheritable Class Fs2EleMollaNonLin
     End Function
 
     ''' <summary>
-    ''' A Nothing on the left always gives False.
+    ''' A Nothing on the left equals only a Nothing on the right.
     ''' </summary>
     Public Shared Operator =(ByVal a As Fs2EleMollaNonLin, ByVal b As Fs2EleMollaNonLin) As Boolean
-        If a Is Nothing Then Return False
+        If a Is Nothing Then Return b Is Nothing
         Return a.Equals(b)
     End Operator
 

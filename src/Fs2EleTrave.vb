@@ -84,7 +84,7 @@ Public Class Fs2EleTrave
     End Function
 
     Public Overloads Shared Operator =(ByVal a As Fs2EleTrave, ByVal b As Fs2EleTrave) As Boolean
-        If a Is Nothing Then Return False
+        If a Is Nothing Then Return b Is Nothing
         Return a.Equals(b)
     End Operator
     Public Overloads Shared Operator <>(ByVal a As Fs2EleTrave, ByVal b As Fs2EleTrave) As Boolean

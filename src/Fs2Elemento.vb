@@ -179,7 +179,7 @@ Public MustInherit Class Fs2Elemento
     End Function
 
     Public Overloads Shared Operator =(ByVal a As Fs2Elemento, ByVal b As Fs2Elemento) As Boolean
-        If a Is Nothing Then Return False
+        If a Is Nothing Then Return b Is Nothing
         Return a.Equals(b)
     End Operator
     Public Overloads Shared Operator <>(ByVal a As Fs2Elemento, ByVal b As Fs2Elemento) As Boolean

@@ -2092,8 +2092,8 @@ Public NotInheritable Class Fs2Modello
     ''' <remarks></remarks>
     Public Overloads Shared Operator =(ByVal a As Fs2Modello, ByVal b As Fs2Modello) As Boolean
 
-        'Un riferimento nullo non è uguale ad alcun modello
-        If a Is Nothing Then Return False
+        'Un riferimento nullo è uguale solo a un altro riferimento nullo
+        If a Is Nothing Then Return b Is Nothing
 
         'Procede con il test di uguaglianza
         Return a.Equals(b)

@@ -174,9 +174,9 @@ Public Module Fs3
             Return True
         End Function
         Public Shared Operator =(ByVal a As DatiGdl, ByVal b As DatiGdl) As Boolean
-            ' A Nothing left operand always yields False, even when the right one is also Nothing.
+            ' A Nothing left operand equals only a Nothing right operand.
             If a Is Nothing Then
-                Return False
+                Return b Is Nothing
             Else
                 Return a.Equals(b)
             End If
@@ -307,9 +307,9 @@ Public Module Fs3
             Return True
         End Function
         Public Shared Operator =(ByVal a As IndiciNodiElemento, ByVal b As IndiciNodiElemento) As Boolean
-            ' A Nothing left operand always yields False, even when the right one is also Nothing.
+            ' A Nothing left operand equals only a Nothing right operand.
             If a Is Nothing Then
-                Return False
+                Return b Is Nothing
             Else
                 Return a.Equals(b)
             End If

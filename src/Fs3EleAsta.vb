@@ -121,11 +121,11 @@ Public NotInheritable Class Fs3EleAsta
         Return True
     End Function
     ''' <summary>
-    ''' A Nothing left operand always yields False, even when the right one is also Nothing.
+    ''' A Nothing left operand equals only a Nothing right operand.
     ''' </summary>
     Public Shared Operator =(ByVal a As Fs3EleAsta, ByVal b As Fs3EleAsta) As Boolean
         If a Is Nothing Then
-            Return False
+            Return b Is Nothing
         Else
             Return a.Equals(b)
         End If

@@ -428,8 +428,8 @@ Public Class Fs3EleAstaNonLin
   End Function
 
   Public Overloads Shared Operator =(a As Fs3EleAstaNonLin, b As Fs3EleAstaNonLin) As Boolean
-    ' A Nothing left operand always gives False, even when both operands are Nothing.
-    If a Is Nothing Then : Return False : End If
+    ' A Nothing left operand equals only a Nothing right operand.
+    If a Is Nothing Then : Return b Is Nothing : End If
     Return a.Equals(b)
   End Operator
   Public Overloads Shared Operator <>(a As Fs3EleAstaNonLin, b As Fs3EleAstaNonLin) As Boolean

@@ -228,8 +228,8 @@ Public NotInheritable Class Fs3EleMolla
   End Function
 
   Public Overloads Shared Operator =(a As Fs3EleMolla, b As Fs3EleMolla) As Boolean
-    ' A Nothing left operand always gives False, even when b is Nothing.
-    If a Is Nothing Then : Return False : End If
+    ' A Nothing left operand equals only a Nothing right operand.
+    If a Is Nothing Then : Return b Is Nothing : End If
     Return a.Equals(b)
   End Operator
   Public Overloads Shared Operator <>(a As Fs3EleMolla, b As Fs3EleMolla) As Boolean

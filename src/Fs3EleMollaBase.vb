@@ -313,11 +313,11 @@ Public Class Fs3EleMollaBase
         Return True
     End Function
     ''' <summary>
-    ''' A Nothing left operand gives False even when b is also Nothing, so Nothing = Nothing is
-    ''' False and &lt;&gt; is True.
+    ''' A Nothing left operand equals only a Nothing right operand, so Nothing = Nothing is
+    ''' True and &lt;&gt; is False.
     ''' </summary>
     Public Overloads Shared Operator =(a As Fs3EleMollaBase, b As Fs3EleMollaBase) As Boolean
-        If a Is Nothing Then Return False
+        If a Is Nothing Then Return b Is Nothing
         Return a.Equals(b)
     End Operator
     Public Overloads Shared Operator <>(a As Fs3EleMollaBase, b As Fs3EleMollaBase) As Boolean

@@ -1072,11 +1072,11 @@ Public NotInheritable Class Fs3EleMollaNonLin
  End Function
 
  ''' <summary>
- ''' A Nothing left operand gives False even when the right one is also Nothing, and so Nothing
- ''' &lt;&gt; Nothing gives True.
+ ''' A Nothing left operand equals only a Nothing right operand, and so Nothing &lt;&gt;
+ ''' Nothing gives False.
  ''' </summary>
  Public Shared Operator =(ByVal a As Fs3EleMollaNonLin, ByVal b As Fs3EleMollaNonLin) As Boolean
-  If a Is Nothing Then Return False
+  If a Is Nothing Then Return b Is Nothing
   Return a.Equals(b)
  End Operator
 

@@ -728,7 +728,7 @@ Public NotInheritable Class Fs3Nodo
     Return True
   End Function
   Public Shared Operator =(ByVal a As Fs3Nodo, ByVal b As Fs3Nodo) As Boolean
-    If a Is Nothing Then Return False
+    If a Is Nothing Then Return b Is Nothing
     Return a.Equals(b)
   End Operator
   Public Shared Operator <>(ByVal a As Fs3Nodo, ByVal b As Fs3Nodo) As Boolean
@@ -1039,7 +1039,7 @@ Public NotInheritable Class Fs3Nodo
       Return True
     End Function
     Public Shared Operator =(ByVal a As ForzeNodali, ByVal b As ForzeNodali) As Boolean
-      If a Is Nothing Then Return False
+      If a Is Nothing Then Return b Is Nothing
       Return a.Equals(b)
     End Operator
     Public Shared Operator <>(ByVal a As ForzeNodali, ByVal b As ForzeNodali) As Boolean

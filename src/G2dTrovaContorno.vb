@@ -1115,7 +1115,7 @@ End Sub
   ''' </returns>
   ''' -----------------------------------------------------------------------------------------------
   Public Shared Operator =(ByVal a As G2dTrovaContorno, ByVal b As G2dTrovaContorno) As Boolean
-    If CObj(a) Is Nothing Then Return False
+    If CObj(a) Is Nothing Then Return CObj(b) Is Nothing
     Return a.Equals(b)
   End Operator
   ''' <summary>
@@ -1331,7 +1331,7 @@ End Sub
     '''   Controllo di eguaglianza ( per compatibilita' con VB6 )
     ''' </summary>
     Public Shared Operator =(ByVal a As G2dTrovaContorno.Segmento, ByVal b As G2dTrovaContorno.Segmento) As Boolean
-      If CObj(a) Is Nothing Then Return False
+      If CObj(a) Is Nothing Then Return CObj(b) Is Nothing
       Return a.Equals(b)
     End Operator
     ''' <summary>

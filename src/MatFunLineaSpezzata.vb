@@ -255,10 +255,9 @@ Public NotInheritable Class MatFunLineaSpezzata
         End Function
 
         Public Overloads Shared Operator =(ByVal a As Posizione, ByVal b As Posizione) As Boolean
-            ' A Nothing on the left gives False even when b is also Nothing, and <> then gives
-            ' True. Use Is Nothing to test for null.
+            ' A Nothing on the left equals only a Nothing on the right, and <> then gives False.
             If a Is Nothing Then
-                Return False
+                Return b Is Nothing
             End If
             Return a.Equals(b)
         End Operator
@@ -1567,7 +1566,7 @@ Public NotInheritable Class MatFunLineaSpezzata
 
     Public Overloads Shared Operator =(ByVal a As MatFunLineaSpezzata, ByVal b As MatFunLineaSpezzata) As Boolean
         If a Is Nothing Then
-            Return False
+            Return b Is Nothing
         End If
         Return a.Equals(b)
     End Operator

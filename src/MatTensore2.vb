@@ -134,9 +134,9 @@ Public Class MatTensore2
     ''' </summary>
     ''' <returns>Vero se i due tensori hanno tutti gli elementi (e le dimensioni) uguali</returns>
     Public Overloads Shared Operator =(ByVal a As MatTensore2, ByVal b As MatTensore2) As Boolean
-        ' A Nothing left operand always gives False, even when b is also Nothing, so Nothing <>
-        ' Nothing is True. Test for Nothing with Is.
-        If (a Is Nothing) Then Return False
+        ' A Nothing left operand equals only a Nothing right operand, so Nothing <> Nothing is
+        ' False.
+        If (a Is Nothing) Then Return (b Is Nothing)
         Return a.Equals(b)
     End Operator
 

@@ -634,8 +634,8 @@ esqz:
 	''' <returns></returns>
 	''' <remarks></remarks>
 	Public Shared Operator =(ByVal a As SdcSestettoSol, ByVal b As SdcSestettoSol) As Boolean
-		' A Nothing left operand gives False even when b is Nothing too, and <> then gives True.
-		If a Is Nothing Then Return False
+		' A Nothing left operand equals only a Nothing right operand, and <> then gives False.
+		If a Is Nothing Then Return b Is Nothing
 
 		Return a.Equals(b)
 	End Operator

@@ -142,9 +142,9 @@ Public NotInheritable Class SdcAreaFerro
         Return True
     End Function
     Public Shared Operator =(ByVal a As SdcAreaFerro, ByVal b As SdcAreaFerro) As Boolean
-        ' A Nothing left operand always gives False, even when b is also Nothing. So Nothing =
-        ' Nothing is False and Nothing <> Nothing is True.
-        If a Is Nothing Then Return False
+        ' A Nothing left operand equals only a Nothing right operand. So Nothing = Nothing is
+        ' True and Nothing <> Nothing is False.
+        If a Is Nothing Then Return b Is Nothing
         Return a.Equals(b)
     End Operator
     Public Shared Operator <>(ByVal a As SdcAreaFerro, ByVal b As SdcAreaFerro) As Boolean
@@ -316,7 +316,7 @@ Public NotInheritable Class SdcDefoPiana
         Return True
     End Function
     Public Shared Operator =(ByVal a As SdcDefoPiana, ByVal b As SdcDefoPiana) As Boolean
-        If a Is Nothing Then Return False
+        If a Is Nothing Then Return b Is Nothing
         Return a.Equals(b)
     End Operator
     Public Shared Operator <>(ByVal a As SdcDefoPiana, ByVal b As SdcDefoPiana) As Boolean
@@ -746,7 +746,7 @@ Public NotInheritable Class SdcTensoreTens
     End Function
 
     Public Shared Operator =(ByVal a As SdcTensoreTens, ByVal b As SdcTensoreTens) As Boolean
-        If a Is Nothing Then Return False
+        If a Is Nothing Then Return b Is Nothing
         Return a.Equals(b)
     End Operator
 
@@ -987,7 +987,7 @@ Public NotInheritable Class SdcCerchioMohr
         Return True
     End Function
     Public Shared Operator =(ByVal a As SdcCerchioMohr, ByVal b As SdcCerchioMohr) As Boolean
-        If a Is Nothing Then Return False
+        If a Is Nothing Then Return b Is Nothing
         Return a.Equals(b)
     End Operator
     Public Shared Operator <>(ByVal a As SdcCerchioMohr, ByVal b As SdcCerchioMohr) As Boolean

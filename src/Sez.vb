@@ -292,8 +292,8 @@ Public Class SezInsRisVerMNTA
     End Function
     ''' <summary> overload operatore di confronto</summary>
     Public Shared Operator =(ByVal a As SezInsRisVerMNTA, ByVal b As SezInsRisVerMNTA) As Boolean
-        ' A Nothing left operand gives False, so Nothing = Nothing is False.
-        If a Is Nothing Then Return False
+        ' A Nothing left operand equals only a Nothing right operand, so Nothing = Nothing is True.
+        If a Is Nothing Then Return b Is Nothing
         Return a.Equals(b)
     End Operator
     ''' <summary> overload operatore di confronto</summary>
@@ -459,8 +459,8 @@ Public Class SezInsRisVerMNSLU
     End Function
     ''' <summary> overload operatore di confronto</summary>
     Public Shared Operator =(ByVal a As SezInsRisVerMNSLU, ByVal b As SezInsRisVerMNSLU) As Boolean
-        ' A Nothing left operand gives False, so Nothing = Nothing is False.
-        If a Is Nothing Then Return False
+        ' A Nothing left operand equals only a Nothing right operand, so Nothing = Nothing is True.
+        If a Is Nothing Then Return b Is Nothing
         Return a.Equals(b)
     End Operator
     ''' <summary> overload operatore di confronto</summary>

@@ -400,10 +400,10 @@ Public NotInheritable Class StatIndici
     ''' Operatore di uguaglianza
     ''' </summary>
     Public Shared Operator =(ByVal a As StatIndici, ByVal b As StatIndici) As Boolean
-        ' A Nothing left operand gives False even when the right one is Nothing, so Nothing <>
-        ' Nothing is True.
+        ' A Nothing left operand equals only a Nothing right operand, so Nothing <> Nothing is
+        ' False.
         If a Is Nothing Then
-            Return False
+            Return b Is Nothing
         Else
             Return a.Equals(b)
         End If

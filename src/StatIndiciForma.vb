@@ -101,10 +101,10 @@ Public NotInheritable Class StatIndiciForma
     Public Overloads Shared Operator =( _
         ByVal a As StatIndiciForma, ByVal b As StatIndiciForma _
         ) As Boolean
-        ' A Nothing on the left always yields False. So Nothing = Nothing is False and Nothing <>
-        ' Nothing is True. A Nothing on the right reaches Equals, which returns False.
+        ' A Nothing on the left equals only a Nothing on the right. So Nothing = Nothing is True
+        ' and Nothing <> Nothing is False. A Nothing on the right reaches Equals, which returns False.
         If CObj(a) Is Nothing Then
-            Return False
+            Return CObj(b) Is Nothing
         Else
             Return a.Equals(b)
         End If
@@ -224,7 +224,7 @@ End Class
 
 ''' <summary>
 ''' Holds position indices under the same rules as StatIndiciForma. The setters are Friend, Equals
-''' compares exactly, and a Nothing on the left of = always gives False.
+''' compares exactly, and a Nothing on the left of = equals only a Nothing on the right.
 ''' </summary>
 Public NotInheritable Class StatIndiciPosizione
     Implements ICloneable
@@ -357,7 +357,7 @@ Public NotInheritable Class StatIndiciPosizione
         ByVal a As StatIndiciPosizione, ByVal b As StatIndiciPosizione _
         ) As Boolean
         If CObj(a) Is Nothing Then
-            Return False
+            Return CObj(b) Is Nothing
         Else
             Return a.Equals(b)
         End If
@@ -485,7 +485,7 @@ End Class
 
 ''' <summary>
 ''' Holds eight variability indices. The setters are Friend, Equals compares each Double exactly,
-''' and a Nothing on the left of = always gives False.
+''' and a Nothing on the left of = equals only a Nothing on the right.
 ''' </summary>
 Public NotInheritable Class StatIndiciVariabilita
     Implements ICloneable
@@ -647,7 +647,7 @@ Public NotInheritable Class StatIndiciVariabilita
         ByVal a As StatIndiciVariabilita, ByVal b As StatIndiciVariabilita _
         ) As Boolean
         If CObj(a) Is Nothing Then
-            Return False
+            Return CObj(b) Is Nothing
         Else
             Return a.Equals(b)
         End If

@@ -279,13 +279,13 @@ Public NotInheritable Class SdcSestettoSpo
     ''' <param name="a">primo sestetto (o nothing)</param>
     ''' <param name="b">secondo sestetto (o nothing)</param>
     ''' <returns>True se sono uguali</returns>
-    ''' <remarks>Se a è Nothing il risultato è False</remarks>
+    ''' <remarks>Se a è Nothing il risultato è True solo se anche b è Nothing</remarks>
     Public Shared Operator =(ByVal a As SdcSestettoSpo, _
                              ByVal b As SdcSestettoSpo) As Boolean
-        ' A Nothing left operand gives False even when b is also Nothing, so Nothing = Nothing is
-        ' False and Nothing <> Nothing is True. A Nothing right operand with a non-Nothing left
+        ' A Nothing left operand equals only a Nothing right operand, so Nothing = Nothing is
+        ' True and Nothing <> Nothing is False. A Nothing right operand with a non-Nothing left
         ' one reaches Equals, which returns False.
-        If a Is Nothing Then Return False
+        If a Is Nothing Then Return b Is Nothing
         Return a.Equals(b)
     End Operator
 
@@ -806,13 +806,13 @@ Public NotInheritable Class SdcTernaSol
     ''' <param name="a">primo oggetto (o nothing)</param>
     ''' <param name="b">secondo oggetto (o nothing)</param>
     ''' <returns>True se sono uguali</returns>
-    ''' <remarks>Se a è Nothing il risultato è False</remarks>
+    ''' <remarks>Se a è Nothing il risultato è True solo se anche b è Nothing</remarks>
     Public Shared Operator =(ByVal a As SdcTernaSol, _
                              ByVal b As SdcTernaSol) _
                              As Boolean
-        ' Nothing = Nothing is False and Nothing <> Nothing is True, because a Nothing left
-        ' operand returns False before b is looked at.
-        If a Is Nothing Then Return False
+        ' Nothing = Nothing is True and Nothing <> Nothing is False, because a Nothing left
+        ' operand returns whether b is Nothing too.
+        If a Is Nothing Then Return b Is Nothing
         Return a.Equals(b)
     End Operator
 
