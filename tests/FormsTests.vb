@@ -138,6 +138,23 @@ Public Class FormsTests
         Assert.Equal(4, righe.Length)
         Assert.EndsWith("| Error->Index: 7", righe(2))
         frm.Dispose()
+        ' Un compito che lancia un'eccezione: anche con ChiudiSempre la finestra resta aperta e mostra l'errore.
+        testo = Nothing
+        Using frm2 As New FrmMsgEsecuzione()
+            frm2.MsgOpzioniChiusura = FrmMsgEsecuzione.OpzioniChiusura.ChiudiSempre
+            frm2.MsgFunzioneAvvio = Sub(md As IMsgEsecuzione) Throw New InvalidOperationException("Disco pieno")
+            Using tim As System.Windows.Forms.Timer = Sorveglia(Function()
+                                                                    Dim ok As System.Windows.Forms.Button = Trova(Of System.Windows.Forms.Button)(frm2, "c_ok")
+                                                                    If Not ok.Enabled Then Return False
+                                                                    testo = Trova(Of System.Windows.Forms.RichTextBox)(frm2, "c_rtb").Text
+                                                                    ok.PerformClick()
+                                                                    Return True
+                                                                End Function)
+                frm2.Show(Nothing)
+                Assert.Null(tim.Tag)
+            End Using
+        End Using
+        Assert.Contains("Disco pieno", testo)
     End Sub
 
     <Fact>

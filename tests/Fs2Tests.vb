@@ -148,6 +148,9 @@ Public Class Fs2Tests
             ' punto deformato: la freccia a meta' e' 5/16 di quella in punta
             Dim p As G2dPunto = t.PuntoSuTrave(1.5, 1)
             If verticale Then Assert.Equal(freccia * 5 / 16, p.x, 10) Else Assert.Equal(-freccia * 5 / 16, p.y, 10)
+            ' ricalcolo per rigidezze cambiate (qui le stesse): la freccia resta quella
+            s.Calcola(m, False, True, False, False)
+            Assert.Equal(freccia, If(verticale, n1.SpostamentoX, -n1.SpostamentoY), 10)
         Next
     End Sub
 

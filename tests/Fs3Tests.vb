@@ -68,6 +68,9 @@ Public Class Fs3Tests
         Next
         ' Equilibrio: reazioni + forza della molla (9600 * 0.00625 = 60) = carico.
         Vicino(0, rx, 0.00001) : Vicino(0, ry, 0.00001) : Vicino(300, rz + 60, 0.00001)
+        ' Ricalcolo per rigidezze cambiate (qui le stesse): l'abbassamento resta quello.
+        sol.Calcola(m, False, True, False, False)
+        Vicino(-0.00625, v.SpostamentoZ)
 
         ' Una molla con la sola rigidezza Z, RX o RY non ha "rigidezze tutte nulle".
         Assert.Equal(0, New Fs3EleMolla(0, 0, 1000, 0, 0, 0, "kz", v).Controlla())

@@ -202,6 +202,10 @@ Public Class GeometryTests
         Dim t0, t1 As Double
         Assert.Equal(2, Fis.MotoUniAcceleratoIntersecaPiano(p0, G3dVettore.Zero, g, G3dPunto.Zero, G3dVettore.VersoreKz, t0, t1))
         Assert.Equal(Math.Sqrt(2 * 10 / Fis.gn), Math.Max(t0, t1), 9)
+        ' Da 1000 m con attrito viscoso e precisione 1E-15, sotto il passo dei Double attorno all'istante d'arrivo
+        Dim mu As New G3dVettore(0.1, 0.1, 0.1), pv As New G3dPunto(0, 0, 1000)
+        Assert.Equal(1, Fis.MotoUniAcceleratoVisLinIntersecaPiano(pv, G3dVettore.Zero, g, 1, mu, G3dPunto.Zero, G3dVettore.VersoreKz, t0, t1, 0, 0.000000000000001))
+        Assert.Equal(0, Fis.MotoUniAcceleratoVisLin(pv, G3dVettore.Zero, g, 1, mu, t0).z, 9)
     End Sub
 
     ''' <summary>J17: scorrimento su un piano inclinato 3:4 fino a una retta (con attrito) e fino al bordo di un triangolo (senza).</summary>

@@ -260,6 +260,15 @@ Public Class SectionsTests
         For i As Integer = 0 To originali.Length - 1
             Assert.True(originali(i).Equals(letti(i)), originali(i).GetType().Name)
         Next
+        ' Un insieme vuoto letto in uno che ha barre lo lascia vuoto.
+        Using rdr As System.Xml.XmlReader = System.Xml.XmlReader.Create(New StringReader("<SdcInsAreeFerri versione=""1.0"" n=""0"" xmlns=""urn:t""/>"))
+            rdr.MoveToContent()
+            af.ConvertiDaXml(rdr, "urn:t")
+        End Using
+        Assert.Equal(0, af.Numero)
+        ' Due riferimenti mancanti sono uguali.
+        Dim nessuno As SdcInsAreeFerri = Nothing
+        Assert.True(nessuno = Nothing) : Assert.False(nessuno <> Nothing)
     End Sub
 
     <Fact>
