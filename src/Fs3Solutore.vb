@@ -223,10 +223,9 @@
 
     If modgdl Then
       FemNumerazioneNodi(m)
-      FemCreaMatrici(m)
     End If
     If modgdl OrElse modrig Then
-      If Not modgdl Then FemCreaMatrici(m)
+      FemCreaMatrici(m)
       FemRiempiMatrici(m)
     End If
     If modgdl OrElse modrig OrElse modced Then
