@@ -120,14 +120,16 @@ Public Class FormsTests
                                    md.ErrAscoltatoreEsteso.ErroreNumeroInadatto(-2500, New UMisGrandezza("kN", UMis.Dimensione.Forza, UMis.TipoDimensione.Lineare, 1000), Err.LivelloErrore.Errore)
                                End Sub
         Dim testo As String = Nothing
+        ' Quando Chiudi si abilita, legge il testo della finestra f e preme Chiudi.
+        Dim leggiEChiudi = Function(f As FrmMsgEsecuzione) Sorveglia(Function()
+                                                                         Dim ok As System.Windows.Forms.Button = Trova(Of System.Windows.Forms.Button)(f, "c_ok")
+                                                                         If Not ok.Enabled Then Return False
+                                                                         testo = Trova(Of System.Windows.Forms.RichTextBox)(f, "c_rtb").Text
+                                                                         ok.PerformClick()
+                                                                         Return True
+                                                                     End Function)
         ' ChiudiSeNessunErrore (predefinita) con errori: resta aperta finché non si preme Chiudi.
-        Using tim As System.Windows.Forms.Timer = Sorveglia(Function()
-                                                                Dim ok As System.Windows.Forms.Button = Trova(Of System.Windows.Forms.Button)(frm, "c_ok")
-                                                                If Not ok.Enabled Then Return False
-                                                                testo = Trova(Of System.Windows.Forms.RichTextBox)(frm, "c_rtb").Text
-                                                                ok.PerformClick()
-                                                                Return True
-                                                            End Function)
+        Using tim As System.Windows.Forms.Timer = leggiEChiudi(frm)
             frm.Show(Nothing)
         End Using
         Assert.Equal(System.Windows.Forms.DialogResult.OK, frm.DialogResult)
@@ -143,13 +145,7 @@ Public Class FormsTests
         Using frm2 As New FrmMsgEsecuzione()
             frm2.MsgOpzioniChiusura = FrmMsgEsecuzione.OpzioniChiusura.ChiudiSempre
             frm2.MsgFunzioneAvvio = Sub(md As IMsgEsecuzione) Throw New InvalidOperationException("Disco pieno")
-            Using tim As System.Windows.Forms.Timer = Sorveglia(Function()
-                                                                    Dim ok As System.Windows.Forms.Button = Trova(Of System.Windows.Forms.Button)(frm2, "c_ok")
-                                                                    If Not ok.Enabled Then Return False
-                                                                    testo = Trova(Of System.Windows.Forms.RichTextBox)(frm2, "c_rtb").Text
-                                                                    ok.PerformClick()
-                                                                    Return True
-                                                                End Function)
+            Using tim As System.Windows.Forms.Timer = leggiEChiudi(frm2)
                 frm2.Show(Nothing)
                 Assert.Null(tim.Tag)
             End Using
