@@ -120,8 +120,8 @@ Public Module Stat
     End Function
     Friend Function CalcolaPercentile(f As IList(Of Double), p As Double, ByVal i0 As Integer, ByVal i1 As Integer) As Double
         ' Handled first because at p = 100 the rank i below equals Count, and f(Count) would
-        ' be out of range.
-        If p >= 100.0 Then Return f(f.Count - 1)
+        ' be out of range; a single value is every percentile, and it has no f(1) to read.
+        If p >= 100.0 OrElse f.Count = 1 Then Return f(f.Count - 1)
         p /= 100.0
         Dim r As Double = (f.Count + 1) * p
         Dim i As Double
@@ -133,7 +133,7 @@ Public Module Stat
         i = (p * (f.Count - 1)) + 1
         ' For p >= 0 both branches read positions 0 and 1 whenever r < 1, since i is then
         ' below 2. A negative p also lands in the second branch, so it never indexes -1. Two
-        ' values are read, so the list needs at least two entries when p < 100.
+        ' values are read, so a single entry is returned above.
         If r >= 1.0 Then
             x0 = f(Convert.ToInt32(Math.Floor(i)) - 1)
             x1 = f(Convert.ToInt32(Math.Floor(i)))

@@ -13,6 +13,7 @@ Public Class CoreStatTests
         Assert.Equal(4.5, Stat.CalcolaMediana(F, 0, 7), 12)
         Assert.Equal(4.0, Stat.CalcolaModa(F, 0, 7))
         Assert.Equal(4.5, Stat.CalcolaPercentile(F, 50, 0, 7), 12)
+        Assert.Equal(5.0, Stat.CalcolaPercentile(F, 50, 3, 3))               ' un solo valore: leggeva f(1)
         Assert.Equal(2.0, Stat.CalcolaScartoQuadraticoMedio(F, 5.0, 0, 7), 12)
         Assert.Equal(6.0, Stat.CalcolaMediaGeometrica(F, 0, 1), 12)        ' sqrt(9 * 4)
         Assert.Equal(11.0 / 3.0, Stat.CalcolaMediaAritmetica(F, 1, 3), 12)  ' 4, 2, 5
