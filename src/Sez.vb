@@ -312,12 +312,14 @@ Public Class SezInsRisVerMNTA
         wrt.WriteStartElement(Nome_Elemento, ns_uri)
         wrt.WriteAttributeString(Att_Versione, ns_uri, "1.0")
         ' n is the number of pairs. Each pair is a key element holding the material name, followed
-        ' by the value's own element, and ConvertiDaXml reads them back in that order.
+        ' by the value's own element, then the section strain, and ConvertiDaXml reads them back in
+        ' that order.
         wrt.WriteAttributeString(Att_Numero, ns_uri, XmlConvert.ToString(Numero))
         For Each coppia As KeyValuePair(Of String, SezRisVerMNTA) In Dati
             XmlConv.XmlEleStringSalva(wrt, ns_uri, coppia.Key)
             coppia.Value.ConvertiInXml(wrt, ns_uri)
         Next
+        m_defo.ConvertiInXml(wrt, ns_uri)
         wrt.WriteEndElement() ' esce da me stesso
     End Sub
 
@@ -355,6 +357,13 @@ Public Class SezInsRisVerMNTA
             valore.ConvertiDaXml(rdr, ns_uri)
             Dati.Add(chiave, valore)
         Next
+        ' The section strain follows the pairs; a file written without it keeps the present one.
+        While rdr.NodeType <> XmlNodeType.Element AndAlso rdr.Depth > prof AndAlso rdr.Read()
+        End While
+        If rdr.Depth > prof AndAlso rdr.LocalName = SdcDefoPiana.NomeElementoXml(Nothing) Then
+            m_defo = New SdcDefoPiana
+            m_defo.ConvertiDaXml(rdr, ns_uri)
+        End If
         'Pulisce fino a fine mio Element
         XmlConv.XmlEsciDaElemento(rdr, prof)
     End Sub
@@ -479,12 +488,13 @@ Public Class SezInsRisVerMNSLU
         wrt.WriteStartElement(Nome_Elemento, ns_uri)
         wrt.WriteAttributeString(Att_Versione, ns_uri, "1.0")
         ' Same layout as SezInsRisVerMNTA: n, then for each material a key element followed by the
-        ' SezRisVerMNSLU element.
+        ' SezRisVerMNSLU element, then the section strain.
         wrt.WriteAttributeString(Att_Numero, ns_uri, XmlConvert.ToString(Numero))
         For Each coppia As KeyValuePair(Of String, SezRisVerMNSLU) In Dati
             XmlConv.XmlEleStringSalva(wrt, ns_uri, coppia.Key)
             coppia.Value.ConvertiInXml(wrt, ns_uri)
         Next
+        m_defo.ConvertiInXml(wrt, ns_uri)
         wrt.WriteEndElement() ' esce da me stesso
     End Sub
 
@@ -519,6 +529,13 @@ Public Class SezInsRisVerMNSLU
             valore.ConvertiDaXml(rdr, ns_uri)
             Dati.Add(chiave, valore)
         Next
+        ' The section strain follows the pairs; a file written without it keeps the present one.
+        While rdr.NodeType <> XmlNodeType.Element AndAlso rdr.Depth > prof AndAlso rdr.Read()
+        End While
+        If rdr.Depth > prof AndAlso rdr.LocalName = SdcDefoPiana.NomeElementoXml(Nothing) Then
+            m_defo = New SdcDefoPiana
+            m_defo.ConvertiDaXml(rdr, ns_uri)
+        End If
         'Pulisce fino a fine mio Element
         XmlConv.XmlEsciDaElemento(rdr, prof)
     End Sub

@@ -43,6 +43,11 @@ Public Class SectionsTests
         Assert.True(ra.TensAmmRispettata())
         ' Clone copiava i risultati ma non il piano di deformazione.
         Assert.True(ris.Clone().DefoSezione = ris.DefoSezione)
+        ' L'XML non scriveva il piano di deformazione: riletto, era nullo.
+        Dim letto As New SezInsRisVerMNTA()
+        AndataRitornoXml({ris}, {letto})
+        Assert.True(letto.DefoSezione = ris.DefoSezione)
+        Vicino(rc.TensioneMinima, letto("C25").TensioneMinima)
     End Sub
 
     <Fact>
@@ -101,6 +106,9 @@ Public Class SectionsTests
         Vicino(rp.DefoSezione.LambdaZ, rn.DefoSezione.LambdaZ, 0.001)
         ' Clone copiava i risultati ma non il piano di deformazione.
         Assert.True(rp.Clone().DefoSezione = rp.DefoSezione)
+        Dim lp As New SezInsRisVerMNSLU(), ln As New SezInsRisVerMNSLU()
+        AndataRitornoXml({rp, rn}, {lp, ln})
+        Assert.True(lp.DefoSezione = rp.DefoSezione AndAlso ln.DefoSezione = rn.DefoSezione)
         ' Momento confrontato con 1e-6 fisso invece di Dfi: 2 Ø16 sopra e 3 Ø20 sotto a y = ±0.21,
         ' barre incrudenti, M = 149.8 (barre appena snervate) non convergeva. M = 150.7 non converge
         ' ancora in 500 passi.
