@@ -67,7 +67,7 @@ Public Module AppMod
         If Not String.IsNullOrEmpty(ver) Then
             If xtr.MoveToAttribute("versione", App.XmlNsURICalrara) Then
                 Try
-                    If Double.Parse(xtr.Value) > Double.Parse(ver) Then
+                    If Double.Parse(xtr.Value, Globalization.CultureInfo.InvariantCulture) > Double.Parse(ver, Globalization.CultureInfo.InvariantCulture) Then
                         xtr.Close()
                         Throw New Exception("Versione del file non compatibile.")
                     End If

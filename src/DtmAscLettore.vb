@@ -181,7 +181,7 @@ Public Class DtmAscLettore
             bxc = False
         End If
         s = s.Substring(9).Trim()
-        If Double.TryParse(s, XllCorner) = False Then
+        If Double.TryParse(s, Globalization.NumberStyles.Float Or Globalization.NumberStyles.AllowThousands, Globalization.CultureInfo.InvariantCulture, XllCorner) = False Then
             sr.Close()
             sr.Dispose()
             Exit Function
@@ -202,7 +202,7 @@ Public Class DtmAscLettore
             byc = False
         End If
         s = s.Substring(9).Trim()
-        If Double.TryParse(s, YllCorner) = False Then
+        If Double.TryParse(s, Globalization.NumberStyles.Float Or Globalization.NumberStyles.AllowThousands, Globalization.CultureInfo.InvariantCulture, YllCorner) = False Then
             sr.Close()
             sr.Dispose()
             Exit Function
@@ -222,7 +222,7 @@ Public Class DtmAscLettore
                 Exit Function
             End If
             s = s.Substring(2).Trim()
-            If Double.TryParse(s, Me.Dx) = False Then
+            If Double.TryParse(s, Globalization.NumberStyles.Float Or Globalization.NumberStyles.AllowThousands, Globalization.CultureInfo.InvariantCulture, Me.Dx) = False Then
                 sr.Close()
                 sr.Dispose()
                 Exit Function
@@ -236,14 +236,14 @@ Public Class DtmAscLettore
                 Exit Function
             End If
             s = s.Substring(2).Trim()
-            If Double.TryParse(s, Me.Dy) = False Then
+            If Double.TryParse(s, Globalization.NumberStyles.Float Or Globalization.NumberStyles.AllowThousands, Globalization.CultureInfo.InvariantCulture, Me.Dy) = False Then
                 sr.Close()
                 sr.Dispose()
                 Exit Function
             End If
         Else
             s = s.Substring(8).Trim()
-            If Double.TryParse(s, Me.CellSize) = False Then
+            If Double.TryParse(s, Globalization.NumberStyles.Float Or Globalization.NumberStyles.AllowThousands, Globalization.CultureInfo.InvariantCulture, Me.CellSize) = False Then
                 sr.Close()
                 sr.Dispose()
                 Exit Function
@@ -284,7 +284,7 @@ Public Class DtmAscLettore
         ' line instead. Without that header line, -9999 stays as the no-data value.
         If s.StartsWith("NODATA_value", System.StringComparison.InvariantCultureIgnoreCase) Then
             s = s.Substring(12).Trim()
-            If Double.TryParse(s, NODATA_value) = False Then
+            If Double.TryParse(s, Globalization.NumberStyles.Float Or Globalization.NumberStyles.AllowThousands, Globalization.CultureInfo.InvariantCulture, NODATA_value) = False Then
                 sr.Close()
                 sr.Dispose()
                 Exit Function
@@ -316,7 +316,7 @@ Public Class DtmAscLettore
 
             For Each v In lv
                 val_d = 0.0R
-                If Double.TryParse(v, val_d) = False Then
+                If Double.TryParse(v, Globalization.NumberStyles.Float Or Globalization.NumberStyles.AllowThousands, Globalization.CultureInfo.InvariantCulture, val_d) = False Then
                     Return False
                 End If
                 If Me.CellSize > 0.0R Then

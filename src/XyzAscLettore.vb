@@ -184,11 +184,11 @@ Public Class XyzAscLettore
         End If
         If crd Is Nothing OrElse crd.Length <> nDim Then Return False
         xx = 0.0
-        If Not Double.TryParse(crd(ix), xx) Then Return False
+        If Not Double.TryParse(crd(ix), Globalization.NumberStyles.Float Or Globalization.NumberStyles.AllowThousands, Globalization.CultureInfo.InvariantCulture, xx) Then Return False
         yy = 0.0
-        If Not Double.TryParse(crd(iy), yy) Then Return False
+        If Not Double.TryParse(crd(iy), Globalization.NumberStyles.Float Or Globalization.NumberStyles.AllowThousands, Globalization.CultureInfo.InvariantCulture, yy) Then Return False
         zz = 0.0
-        If Not Double.TryParse(crd(iz), zz) Then Return False
+        If Not Double.TryParse(crd(iz), Globalization.NumberStyles.Float Or Globalization.NumberStyles.AllowThousands, Globalization.CultureInfo.InvariantCulture, zz) Then Return False
 
         Return True
     End Function

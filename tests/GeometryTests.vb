@@ -138,6 +138,17 @@ Public Class GeometryTests
         Assert.Equal(0, tc.PoligonoCalcolato.NumVertici)
     End Sub
 
+    ''' <summary>Esegue la lettura con la cultura di sistema italiana, a virgola decimale.</summary>
+    Friend Shared Function InItaliano(leggi As Func(Of Boolean)) As Boolean
+        Dim cu As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("it-IT")
+        Try
+            Return leggi()
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = cu
+        End Try
+    End Function
+
     ''' <summary>Sottoclasse come quella di un chiamante, per leggere i risultati Protected del lettore ASC.</summary>
     Private Class LettoreAsc
         Inherits DtmAscLettore
@@ -187,6 +198,14 @@ Public Class GeometryTests
         Dim m As New LettoreAsc()
         Assert.False(m.ApriFileAsc(fn))
         Assert.False(m.Esito.Value)
+
+        ' Con la virgola decimale di sistema il punto era letto come separatore delle migliaia
+        File.WriteAllText(fn, "ncols 1" & vbLf & "nrows 1" & vbLf & "xllcorner 0.5" & vbLf & "yllcorner 0" & vbLf &
+                              "cellsize 1" & vbLf & "12.5" & vbLf)
+        Dim d As New LettoreAsc()
+        Assert.True(InItaliano(Function() d.ApriFileAsc(fn)))
+        Assert.Equal(12.5, d.Punto(0, 0).z)
+        Assert.Equal(0.5, d.Angolo().X)
         File.Delete(fn)
     End Sub
 
@@ -297,6 +316,13 @@ Public Class GeometryTests
 
         File.WriteAllText(fn, "0 0" & vbLf & "1 1" & vbLf)
         Assert.False(New LettoreXyz().ApriFileXyz(fn))
+
+        File.WriteAllText(fn, "0;0;12.5" & vbLf & "1.5;0;2" & vbLf)
+        Dim c As New LettoreXyz()
+        Assert.True(InItaliano(Function() c.ApriFileXyz(fn)))
+        Assert.Equal({0.0, 1.5}, c.Griglia()(0))
+        Assert.True(c.Quota(0, 0, z))
+        Assert.Equal(12.5, z)
         File.Delete(fn)
     End Sub
 

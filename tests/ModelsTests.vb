@@ -173,6 +173,9 @@ Public Class ModelsTests
         Dim nf As String = Path.GetTempFileName()
         AppMod.ModelSalvaXML(New ModelloProva(), nf, "Prova", "2.0", Nothing, Nothing)
         Assert.Equal("Versione del file non compatibile.", Assert.Throws(Of Exception)(Function() AppMod.ModelApriXML(New ModelloProva(), nf, "Prova", "1.0", Nothing)).Message)
+        ' Con la virgola decimale di sistema "1.5" e "1.25" erano letti 15 e 125, e il file passava.
+        AppMod.ModelSalvaXML(New ModelloProva(), nf, "Prova", "1.5", Nothing, Nothing)
+        Assert.Equal("Versione del file non compatibile.", Assert.Throws(Of Exception)(Sub() GeometryTests.InItaliano(Function() AppMod.ModelApriXML(New ModelloProva(), nf, "Prova", "1.25", Nothing))).Message)
         Assert.Equal("Formato del file non riconosciuto.", Assert.Throws(Of Exception)(Function() AppMod.ModelApriXML(New ModelloProva(), nf, "Altro", "", Nothing)).Message)
 
         Dim ns As String = String.Format("xmlns:{0}=""{1}""", App.XmlNsPrefixCalrara, App.XmlNsURICalrara)
