@@ -126,8 +126,8 @@ Public Class DtmAscLettore
     End Function
     ''' <summary>
     ''' Header lines must come in a fixed order: ncols, nrows, x origin, y origin, then cellsize or
-    ''' dx followed by dy. Keywords match case-insensitively at the start of the line. Numbers parse
-    ''' with the current culture. An empty file or a short header makes ReadLine return Nothing. The
+    ''' dx followed by dy. Keywords match case-insensitively at the start of the line. Decimal numbers
+    ''' parse with the invariant culture, a dot as decimal mark. An empty file or a short header makes ReadLine return Nothing. The
     ''' Trim then throws, and ApriFileAsc reports False.
     ''' </summary>
     Private Function EseguiLettura(ByVal sr As System.IO.StreamReader) As Boolean
